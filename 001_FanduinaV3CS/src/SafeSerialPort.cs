@@ -1,0 +1,9 @@
+using System.IO.Ports;
+
+namespace FanduinaV3CS
+{
+    //コントローラーボードのシリアルポート
+    public class SafeSerialPort : SerialPort
+    {
+    }
+}
