@@ -23,7 +23,7 @@ namespace FanduinaV3CS
         public static int SidePanelFontSize = 9;
         public static double SidePanelOpacity = 1.0;
         public static double SidePanelResizeRate = 1.0;
-        public static bool SidePanelShowInTaskBar = true;
+        public static bool SidePanelShowInTaskBar = false;
         public static bool SidePanelStartMinimize = false;
         public static bool SidePanelAlwaysOnTop = false;
         public static bool SidePanelSnapToEdge = true;

@@ -1,0 +1,55 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using System.Xml.Serialization;
+
+namespace FanduinaV3CS.Tests
+{
+    // Reaches the program's private handlers and fields the way its own events do.
+    internal static class Harness
+    {
+        public static object Call(object target, string method, params object[] args)
+        {
+            Type type = target as Type ?? target.GetType();
+            MethodInfo info = type.GetMethod(method, BindingFlags.Instance | BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public);
+            return info.Invoke(target is Type ? null : target, args);
+        }
+
+        public static T Field<T>(object target, string name)
+        {
+            Type type = target as Type ?? target.GetType();
+            FieldInfo info = type.GetField(name, BindingFlags.Instance | BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public);
+            return (T)info.GetValue(target is Type ? null : target);
+        }
+
+        // A controller window on its simulated board VRT<n>, polled as timerVRT would poll it.
+        public static FanduinoInterface ConnectVrt(int ficNum)
+        {
+            FanduinoInterface fic = new FanduinoInterface();
+            fic.FicNum = ficNum;
+            fic.Show();
+            fic.PortName = "VRT" + ficNum;
+            fic.PortConnect();
+            return fic;
+        }
+
+        public static void Poll(FanduinoInterface fic, int ticks)
+        {
+            for (int i = 0; i < ticks; i++)
+            {
+                Call(fic, "timerVRT_Tick", fic, EventArgs.Empty);
+            }
+        }
+
+        // Settings.xml as the program saves it, so that starting reads it without a warning box.
+        public static void SaveSettings()
+        {
+            Directory.CreateDirectory("Settings");
+            using (FileStream stream = File.Create("Settings/Settings.xml"))
+            {
+                new XmlSerializer(typeof(FanduinaSettings)).Serialize(stream, new FanduinaSettings());
+            }
+        }
+    }
+}

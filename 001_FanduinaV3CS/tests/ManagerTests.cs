@@ -1,0 +1,170 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+
+namespace FanduinaV3CS.Tests
+{
+    // The tray program's jobs, each through the program's own forms and handlers.
+    public class ManagerTests
+    {
+        [Fact]
+        public void StartShowsSidePanelControllerWindowsAndTrayMenu()
+        {
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                Assert.True(MainForm.SidePanel.Visible);
+                Assert.Equal(FanduinaSettings.FansFanCount, Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans").FanMax);
+                Assert.All(Enumerable.Range(0, FanduinaSettings.FicMax), n => Assert.Equal(n, MainForm.Fic[n].FicNum));
+                Assert.True(Harness.Field<NotifyIcon>(main, "notifyIconFanduina").Visible);
+                ToolStripMenuItem controllers = Harness.Field<ToolStripMenuItem>(main, "controllerSettingsMenu");
+                Assert.Equal(FanduinaSettings.FicMax, controllers.DropDownItems.Count);
+                MainForm.SidePanel.Close();
+            }
+        }
+
+        [Fact]
+        public void SimulatedBoardReportsAndFollowsTemperatureAndSentLines()
+        {
+            using (FanduinoInterface fic = Harness.ConnectVrt(0))
+            {
+                Harness.Poll(fic, 700);
+                Assert.Equal("F0.00", fic.Firm);
+                Assert.Equal(FanduinaSettings.FicProp[0].VrtFancon.VrtTemperature[0], fic.ThmData[0].ThmValue);
+                Assert.True(fic.FanData[0].FanTach > 0);
+                Assert.Contains(Harness.Field<ListBox>(fic, "listSerialDataLines").Items.Cast<string>(), line => line.StartsWith("Thm,1,"));
+
+                // Click the sensor's value, set 70 and click again, as a user edits it.
+                FicThmInfo sensor = Harness.Field<FicThmInfo[]>(fic, "ThmInfo")[0];
+                Harness.Call(sensor, "thmValue_Click", sensor, EventArgs.Empty);
+                Harness.Field<NumericUpDown>(sensor, "thmSet").Value = 70;
+                Harness.Call(sensor, "thmValue_Click", sensor, EventArgs.Empty);
+                Harness.Field<TextBox>(fic, "commandSend").Text = "SetPrm,Dmax,80,80,80,80";
+                Harness.Call(fic, "buttonSend_Click", fic, EventArgs.Empty);
+                Harness.Poll(fic, 700);
+                Assert.Equal(80, fic.FanData[0].FanDuty);
+                Assert.Equal(70, FanduinaSettings.FicProp[0].VrtFancon.VrtTemperature[0]);
+                FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
+            }
+        }
+
+        [Fact]
+        public void SidePanelShowsTheConnectedBoard()
+        {
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                FanduinoInterface fic = MainForm.Fic[0];
+                fic.PortName = "VRT0";
+                fic.PortConnect();
+                Harness.Poll(fic, 700);
+                Harness.Call(MainForm.SidePanel, "timerSidePanel_Tick", null, EventArgs.Empty);
+                SidePanelFans fans = Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans");
+                Assert.Equal(fic.FanData[0].FanTach.ToString(), Harness.Field<Label>(fans.Fan[0], "dispFanTach").Text);
+                MainForm.SidePanel.Close();
+            }
+        }
+
+        [Fact]
+        public void StalledFanAndHotSensorRaiseAlarms()
+        {
+            using (FanduinoInterface fic = Harness.ConnectVrt(0))
+            {
+                Harness.Poll(fic, 20);
+                fic.FanCount = 1;
+                fic.ThmCount = 1;
+                fic.FanData[0] = new FanDataStruct(0, 0) { FanDuty = 50, FanTach = 0 };
+                FicPropStruct prop = FanduinaSettings.FicProp[0];
+                prop.AlarmFanEnable[0] = prop.AlarmThmEnable[0] = true;
+                prop.AlarmThmValue[0] = 30;
+                prop.AlarmThmTimer = 0;
+                AlarmFanEventArgs fanAlarm = null;
+                AlarmThmEventArgs thmAlarm = null;
+                fic.AlarmFanEvent += (s, e) => fanAlarm = e;
+                fic.AlarmThmEvent += (s, e) => thmAlarm = e;
+                Harness.Call(fic, "timerAlarm_Tick", null, EventArgs.Empty);
+                FanduinaSettings.FicProp[0] = new FicPropStruct();
+                Assert.Equal(0, fanAlarm.FanNum);
+                Assert.Equal(30, thmAlarm.ThmAlarm);
+            }
+        }
+
+        [Fact]
+        public void LogIsWrittenWithHeaderAndValues()
+        {
+            using (FanduinoInterface fic = Harness.ConnectVrt(0))
+            {
+                Harness.Poll(fic, 700);
+                FanduinaSettings.FicProp[0].LogEnable = true;
+                Harness.Call(fic, "timerLog_Tick", null, EventArgs.Empty);
+                FanduinaSettings.FicProp[0].LogEnable = false;
+                string log = "LogFiles/Log-" + DateTime.Now.ToString("yyyy-MM-dd") + "-0-F0.00.txt";
+                string[] lines = File.ReadAllLines(log);
+                File.Delete(log);
+                Assert.StartsWith(DateTime.Now.ToString("yyyy-MM-dd") + ",Thm1", lines[0]);
+                Assert.Equal(1 + 4 + 4 + 4, lines[1].Split(',').Length);
+            }
+        }
+
+        [Fact]
+        public void TrayIconShowsTheChosenSensor()
+        {
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                FanduinaSettings.ThmDispProp[1].ThmIconOverlay = true;
+                Harness.Call(main, "timerIcon_Tick", null, EventArgs.Empty);
+                FanduinaSettings.ThmDispProp[1].ThmIconOverlay = false;
+                Assert.Equal(MainForm.Fic[0].ImpThmParam[1].ThmName, Harness.Field<NotifyIcon>(main, "notifyIconFanduina").Text);
+                MainForm.SidePanel.Close();
+            }
+        }
+
+        [Fact]
+        public void ExitSavesSettingsAndTheNextStartRestoresThem()
+        {
+            Harness.SaveSettings();
+            MainForm main = new MainForm();
+            main.Show();
+            FanduinaSettings.SidePanelOpacity = 0.7;
+            FanduinaSettings.FicProp[1].PortName = "VRT1";
+            FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 44;
+            Harness.Call(main, "eixtFanduinaV3_Click", null, EventArgs.Empty);
+            FanduinaSettings.SidePanelOpacity = 1;
+            FanduinaSettings.FicProp[1].PortName = "off";
+            FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 50;
+
+            Harness.Call(new MainForm(), "SettingsLoad");
+            Assert.Equal(0.7, FanduinaSettings.SidePanelOpacity);
+            Assert.Equal("VRT1", FanduinaSettings.FicProp[1].PortName);
+            Assert.Equal(44, FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax);
+            FanduinaSettings.SidePanelOpacity = 1;
+            FanduinaSettings.FicProp[1].PortName = "off";
+            FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
+        }
+
+        [Fact]
+        public void ReadmeOpensInWordpad()
+        {
+            string bin = Path.GetFullPath("fakebin");
+            Directory.CreateDirectory(bin);
+            File.WriteAllText(bin + "/Wordpad", "#!/bin/sh\necho \"$1\" > \"" + bin + "/opened\"\n");
+            File.Delete(bin + "/opened");
+            System.Diagnostics.Process.Start("chmod", "+x " + bin + "/Wordpad").WaitForExit();
+            string path = Environment.GetEnvironmentVariable("PATH");
+            Environment.SetEnvironmentVariable("PATH", bin + ":" + path);
+            using (SidePanel panel = new SidePanel())
+            {
+                Harness.Call(panel, "readMeFile_Click", null, EventArgs.Empty);
+            }
+            Environment.SetEnvironmentVariable("PATH", path);
+            for (int i = 0; i < 50 && !File.Exists(bin + "/opened"); i++) System.Threading.Thread.Sleep(100);
+            Assert.Equal(Properties.Resources.ReadmeFileName, File.ReadAllText(bin + "/opened").Trim());
+        }
+    }
+}
