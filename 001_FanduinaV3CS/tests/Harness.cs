@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using System.Xml.Serialization;
@@ -40,6 +41,35 @@ namespace FanduinaV3CS.Tests
             {
                 Call(fic, "timerVRT_Tick", fic, EventArgs.Empty);
             }
+        }
+
+        // Runs the action, answering each message box it shows; gives their texts.
+        public static System.Collections.Generic.List<string> Messages(Action action)
+        {
+            var texts = new System.Collections.Generic.List<string>();
+            bool done = false;
+            System.Threading.Thread answer = new System.Threading.Thread(() =>
+            {
+                while (!done)
+                {
+                    System.Threading.Thread.Sleep(100);
+                    try
+                    {
+                        foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList())
+                        {
+                            box.BeginInvoke((Action)(() => { if (box.Visible) { texts.Add(Field<string>(box, "msgbox_text")); box.DialogResult = DialogResult.OK; } }));
+                        }
+                    }
+                    catch (Exception)
+                    {
+                    }
+                }
+            });
+            answer.Start();
+            action();
+            done = true;
+            answer.Join();
+            return texts;
         }
 
         // Settings.xml as the program saves it, so that starting reads it without a warning box.
