@@ -47,12 +47,11 @@ namespace FanduinaV3CS.Tests
         public static System.Collections.Generic.List<string> Messages(Action action)
         {
             var texts = new System.Collections.Generic.List<string>();
-            bool done = false;
+            var stop = new System.Threading.ManualResetEvent(false);
             System.Threading.Thread answer = new System.Threading.Thread(() =>
             {
-                while (!done)
+                while (!stop.WaitOne(100))
                 {
-                    System.Threading.Thread.Sleep(100);
                     try
                     {
                         foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList())
@@ -67,7 +66,7 @@ namespace FanduinaV3CS.Tests
             });
             answer.Start();
             action();
-            done = true;
+            stop.Set();
             answer.Join();
             return texts;
         }

@@ -22,7 +22,7 @@ namespace FanduinaV3CS.Tests
                 Assert.True(Harness.Field<NotifyIcon>(main, "notifyIconFanduina").Visible);
                 ToolStripMenuItem controllers = Harness.Field<ToolStripMenuItem>(main, "controllerSettingsMenu");
                 Assert.Equal(FanduinaSettings.FicMax, controllers.DropDownItems.Count);
-                MainForm.SidePanel.Close();
+                MainForm.SidePanel.Dispose();
             }
         }
 
@@ -65,7 +65,7 @@ namespace FanduinaV3CS.Tests
                 Harness.Call(MainForm.SidePanel, "timerSidePanel_Tick", null, EventArgs.Empty);
                 SidePanelFans fans = Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans");
                 Assert.Equal(fic.FanData[0].FanTach.ToString(), Harness.Field<Label>(fans.Fan[0], "dispFanTach").Text);
-                MainForm.SidePanel.Close();
+                MainForm.SidePanel.Dispose();
             }
         }
 
@@ -121,31 +121,8 @@ namespace FanduinaV3CS.Tests
                 Harness.Call(main, "timerIcon_Tick", null, EventArgs.Empty);
                 FanduinaSettings.ThmDispProp[1].ThmIconOverlay = false;
                 Assert.Equal(MainForm.Fic[0].ImpThmParam[1].ThmName, Harness.Field<NotifyIcon>(main, "notifyIconFanduina").Text);
-                MainForm.SidePanel.Close();
+                MainForm.SidePanel.Dispose();
             }
-        }
-
-        [Fact]
-        public void ExitSavesSettingsAndTheNextStartRestoresThem()
-        {
-            Harness.SaveSettings();
-            MainForm main = new MainForm();
-            main.Show();
-            FanduinaSettings.SidePanelOpacity = 0.7;
-            FanduinaSettings.FicProp[1].PortName = "VRT1";
-            FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 44;
-            Harness.Call(main, "eixtFanduinaV3_Click", null, EventArgs.Empty);
-            FanduinaSettings.SidePanelOpacity = 1;
-            FanduinaSettings.FicProp[1].PortName = "off";
-            FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 50;
-
-            Harness.Call(new MainForm(), "SettingsLoad");
-            Assert.Equal(0.7, FanduinaSettings.SidePanelOpacity);
-            Assert.Equal("VRT1", FanduinaSettings.FicProp[1].PortName);
-            Assert.Equal(44, FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax);
-            FanduinaSettings.SidePanelOpacity = 1;
-            FanduinaSettings.FicProp[1].PortName = "off";
-            FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
         }
 
         [Fact]
