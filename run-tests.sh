@@ -7,7 +7,9 @@ if [ -z "${DISPLAY:-}" ]; then
   Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & xvfb=$!
   export DISPLAY=:97; sleep 2
 fi
+gcc -shared -fPIC -o stubs/serialboard/libptyioctl.so stubs/serialboard/ptyioctl.c -ldl &&
 dotnet build -v q -nologo FanduinaV3.slnx || { echo "0 passed, 1 failed"; exit 1; }
+export LD_PRELOAD="$PWD/stubs/serialboard/libptyioctl.so"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do
