@@ -1,0 +1,33 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using Xunit;
+
+namespace FanduinaV3CS.Tests
+{
+    // External programs as temperature sources, on their stand-ins in stubs/.
+    public class ExternalProgramTests
+    {
+        private static readonly string Stubs = Path.GetFullPath("../../../../../stubs");
+
+        [Fact]
+        public void CoreTempIsStartedFromItsPathAndItsCoresAreListed()
+        {
+            File.WriteAllLines(Stubs + "/coretemp/CoreTemp.input", new[] { "TestCPU", "2", "2", "30 20 35 25", "100 90", "0", "1" });
+            FanduinaSettings.CoreTempPath = Stubs + "/coretemp/CoreTemp";
+            ExThermoEnumArgs args = new ExThermoEnumArgs(9, 0);
+            ExThermoClass.ExThermoEnumRequest(true, ref args);
+            for (int i = 0; i < 50 && !args.Success; i++)
+            {
+                System.Threading.Thread.Sleep(100);
+                ExThermoClass.ExThermoEnumRequest(true, ref args);
+            }
+            Process.Start("pkill", "-f stubs/coretemp/CoreTemp").WaitForExit();
+            File.Delete(Stubs + "/coretemp/CoreTemp.input");
+            Assert.Equal(new[] { "TestCPU Core0", "TestCPU Core1", "TestCPU CoreMean", "TestCPU CoreMax" }, args.ExThermoName.Cast<string>().Take(4));
+            // Distance to TjMax: 100 - 30 and 100 - 20 on the first CPU, 90 - 35 and 90 - 25 on the second.
+            Assert.Equal(new[] { 70.0, 80.0, 75.0, 80.0, 55.0, 65.0, 60.0, 80.0 }, args.ExThermoValue.Cast<double>());
+        }
+    }
+}
