@@ -8,6 +8,7 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:97; sleep 2
 fi
 gcc -shared -fPIC -o stubs/serialboard/libptyioctl.so stubs/serialboard/ptyioctl.c -ldl &&
+gcc -shared -fPIC -o stubs/speedfan/libkernel32.so stubs/speedfan/kernel32.c -lrt &&
 dotnet build -v q -nologo FanduinaV3.slnx || { echo "0 passed, 1 failed"; exit 1; }
 export LD_PRELOAD="$PWD/stubs/serialboard/libptyioctl.so"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"

@@ -29,5 +29,24 @@ namespace FanduinaV3CS.Tests
             // Distance to TjMax: 100 - 30 and 100 - 20 on the first CPU, 90 - 35 and 90 - 25 on the second.
             Assert.Equal(new[] { 70.0, 80.0, 75.0, 80.0, 55.0, 65.0, 60.0, 80.0 }, args.ExThermoValue.Cast<double>());
         }
+    
+
+        [Fact]
+        public void SpeedFanIsStartedFromItsPathAndItsTemperaturesAreListed()
+        {
+            File.WriteAllText(Stubs + "/speedfan/SpeedFan.input", "4550 3012");
+            FanduinaSettings.SpeedfanPath = Stubs + "/speedfan/SpeedFan";
+            ExThermoEnumArgs args = new ExThermoEnumArgs(9, 1);
+            ExThermoClass.ExThermoEnumRequest(true, ref args);
+            for (int i = 0; i < 50 && !args.Success; i++)
+            {
+                System.Threading.Thread.Sleep(100);
+                ExThermoClass.ExThermoEnumRequest(true, ref args);
+            }
+            Process.Start("pkill", "-f stubs/speedfan/SpeedFan").WaitForExit();
+            File.Delete(Stubs + "/speedfan/SpeedFan.input");
+            Assert.Equal(new[] { "SpeedFanTemperature(0)", "SpeedFanTemperature(1)" }, args.ExThermoName.Cast<string>());
+            Assert.Equal(new[] { 45.5, 30.12 }, args.ExThermoValue.Cast<double>());
+        }
     }
 }
