@@ -16,6 +16,7 @@ namespace FanduinaV3CS.Tests
         {
             File.WriteAllLines(Stubs + "/coretemp/CoreTemp.input", new[] { "TestCPU", "2", "2", "30 20 35 25", "100 90", "0", "1" });
             FanduinaSettings.CoreTempPath = Stubs + "/coretemp/CoreTemp";
+            Harness.SetField(typeof(ExThermoClass), "CoreTempStarted", false);
             ExThermoEnumArgs args = new ExThermoEnumArgs(9, 0);
             ExThermoClass.ExThermoEnumRequest(true, ref args);
             for (int i = 0; i < 50 && !args.Success; i++)
@@ -36,6 +37,7 @@ namespace FanduinaV3CS.Tests
         {
             File.WriteAllText(Stubs + "/speedfan/SpeedFan.input", "4550 3012");
             FanduinaSettings.SpeedfanPath = Stubs + "/speedfan/SpeedFan";
+            Harness.SetField(typeof(ExThermoClass), "startedSF", false);
             ExThermoEnumArgs args = new ExThermoEnumArgs(9, 1);
             ExThermoClass.ExThermoEnumRequest(true, ref args);
             for (int i = 0; i < 50 && !args.Success; i++)
@@ -47,6 +49,22 @@ namespace FanduinaV3CS.Tests
             File.Delete(Stubs + "/speedfan/SpeedFan.input");
             Assert.Equal(new[] { "SpeedFanTemperature(0)", "SpeedFanTemperature(1)" }, args.ExThermoName.Cast<string>());
             Assert.Equal(new[] { 45.5, 30.12 }, args.ExThermoValue.Cast<double>());
+        }
+    
+
+        [Fact]
+        public void WithNoPathTheProgramAsksForItAndACancelLeavesTheSourceEmpty()
+        {
+            // As on a fresh start: CoreTemp not yet launched and its message not yet shown.
+            Harness.SetField(typeof(ExThermoClass), "CoreTempStarted", false);
+            Harness.SetField(typeof(ExThermoClass), "MsgCTRunShown", false);
+            FanduinaSettings.CoreTempPath = "";
+            ExThermoEnumArgs args = new ExThermoEnumArgs(9, 0);
+            var shown = Harness.Messages(() => ExThermoClass.ExThermoEnumRequest(true, ref args));
+            Assert.Equal(Properties.Resources.MsgCoreTempRun, shown[0]);
+            Assert.Equal(2, shown.Count);
+            Assert.False(args.Success);
+            Assert.Equal("", FanduinaSettings.CoreTempPath);
         }
     }
 }

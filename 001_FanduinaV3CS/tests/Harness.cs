@@ -24,6 +24,11 @@ namespace FanduinaV3CS.Tests
             return (T)info.GetValue(target is Type ? null : target);
         }
 
+        public static void SetField(Type type, string name, object value)
+        {
+            type.GetField(name, BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public).SetValue(null, value);
+        }
+
         // A controller window on its simulated board VRT<n>, polled as timerVRT would poll it.
         public static FanduinoInterface ConnectVrt(int ficNum)
         {
@@ -57,6 +62,11 @@ namespace FanduinaV3CS.Tests
                         foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList())
                         {
                             box.BeginInvoke((Action)(() => { if (box.Visible) { texts.Add(Field<string>(box, "msgbox_text")); box.DialogResult = DialogResult.OK; } }));
+                        }
+                        // Any other modal window (a file dialog) is cancelled and named by its type.
+                        foreach (Form other in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.GetType().Name != "MessageBoxForm").ToList())
+                        {
+                            other.BeginInvoke((Action)(() => { if (other.Visible) { texts.Add(other.GetType().Name); other.DialogResult = DialogResult.Cancel; } }));
                         }
                     }
                     catch (Exception)
