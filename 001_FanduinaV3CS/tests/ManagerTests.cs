@@ -70,6 +70,26 @@ namespace FanduinaV3CS.Tests
         }
 
         [Fact]
+        public void SidePanelFollowsItsSettingsDialog()
+        {
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                MainForm.SidePanel.sidePanelConfig_Click(null, EventArgs.Empty);
+                SidePanelConfigDialog dialog = Harness.Field<SidePanelConfigDialog>(MainForm.SidePanel, "SpDialog");
+                Harness.Field<NumericUpDown>(dialog, "fanCount").Value = 6;
+                Harness.Field<NumericUpDown>(dialog, "opacity").Value = 80;
+                Harness.Call(dialog, "ok_Click", null, EventArgs.Empty);
+                Assert.Equal(6, Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans").FanMax);
+                Assert.Equal(0.8, MainForm.SidePanel.Opacity, 2);
+                FanduinaSettings.FansFanCount = 4;
+                FanduinaSettings.SidePanelOpacity = 1;
+                MainForm.SidePanel.Dispose();
+            }
+        }
+
+        [Fact]
         public void StalledFanAndHotSensorRaiseAlarms()
         {
             using (FanduinoInterface fic = Harness.ConnectVrt(0))
