@@ -47,7 +47,7 @@ namespace FanduinaV3CS
         {
             FicNum = ficNum;
             ThpValue = new float[MainForm.FicThpMax];
-            ThpArray = new float[MainForm.FicThpMax, 32];
+            ThpArray = new float[MainForm.FicThpMax, 64];
         }
     }
 
