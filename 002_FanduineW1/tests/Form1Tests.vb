@@ -12,4 +12,15 @@ Public Class Form1Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AdapterBoxListsTheAdaptersBySerialNumber()
+        IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4", "FT000002"})
+        Using form As New Form1()
+            form.Show()
+            GetType(Form1).GetMethod("FT232RL_Serial_Clicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.FT232RL_Serial, EventArgs.Empty})
+            Assert.Equal({"A1B2C3D4", "FT000002"}, form.FT232RL_Serial.Items.Cast(Of String)().Select(Function(s) s.Trim()).ToArray())
+        End Using
+        IO.File.Delete("ftd2xx-devices.txt")
+    End Sub
+
 End Class
