@@ -1,23 +1,51 @@
-/* Stand-in for FTDI's FTD2XX.DLL, loaded by Mono through the dllmap in FanduineW1.exe.config.
- * So far it offers the adapter list: the adapters are the serial numbers listed one a line in
- * ftd2xx-devices.txt in the current folder, written by the tester; with none, listing fails
- * with FT_DEVICE_NOT_FOUND, as with no adapter plugged in. */
+/* Stand-in for FTDI's FTD2XX.DLL with an AVR chip on the adapter's pins, loaded by Mono through
+ * the dllmap in FanduineW1.exe.config.
+ * Adapters: ftd2xx-devices.txt in the current folder, one a line: "<serial number> <part>", part
+ * being ATmega88, ATmega88P, ATmega168, ATmega168P, ATmega328P or ATtiny85; with none, listing
+ * fails with FT_DEVICE_NOT_FOUND, as with no adapter plugged in. The chip's fuses, lock, flash and
+ * EEPROM are kept in <serial number>.chip in the same folder, so a later run reads them back.
+ * Synchronous bit-bang: each written byte sets the output pins; the byte read back for it is the
+ * pin state sampled just before, with MISO (D3) driven by the chip. The chip decodes low-voltage
+ * serial programming from RST (D7) low, SCK (D5) rising edges and MOSI (D6). */
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
 
 #define FT_OK 0
+#define FT_INVALID_HANDLE 1
 #define FT_DEVICE_NOT_FOUND 2
 #define FT_LIST_NUMBER_ONLY 0x80000000u
 #define FT_LIST_BY_INDEX 0x40000000u
 
-static int read_devices(char serials[][16], int max)
+#define PIN_PWR 0x01
+#define PIN_MISO 0x08
+#define PIN_SCK 0x20
+#define PIN_MOSI 0x40
+#define PIN_RST 0x80
+
+struct chip {
+    unsigned char sig[3], lfuse, hfuse, efuse, lock;
+    unsigned char flash[32768], eeprom[1024];
+};
+
+static struct chip chip;
+static char serial_open[16], device_part[16];
+static int is_open;
+static unsigned char pins = 0xFF, mask;
+static unsigned char rx[65536];
+static int rx_len;
+/* serial programming state */
+static int enabled, bitcount, bytepos;
+static unsigned char in_byte, cmd[4], out[4];
+static int load_addr[256], load_hi[256], load_val[256], loads;
+
+static int read_devices(char serials[][16], char parts[][16], int max)
 {
     FILE *f = fopen("ftd2xx-devices.txt", "r");
     int n = 0;
     if (!f)
         return 0;
-    while (n < max && fscanf(f, "%15s", serials[n]) == 1)
+    while (n < max && fscanf(f, "%15s %15s", serials[n], parts[n]) == 2)
         n++;
     fclose(f);
     return n;
@@ -25,8 +53,8 @@ static int read_devices(char serials[][16], int max)
 
 int FT_ListDevices(void *arg1, void *arg2, unsigned int flags)
 {
-    char serials[8][16];
-    int count = read_devices(serials, 8);
+    char serials[8][16], parts[8][16];
+    int count = read_devices(serials, parts, 8);
     if (count == 0)
         return FT_DEVICE_NOT_FOUND;
     if (flags & FT_LIST_NUMBER_ONLY) {
@@ -41,4 +69,218 @@ int FT_ListDevices(void *arg1, void *arg2, unsigned int flags)
         return FT_OK;
     }
     return FT_DEVICE_NOT_FOUND;
+}
+
+static void chip_path(char *path)
+{
+    snprintf(path, 64, "%s.chip", serial_open);
+}
+
+static void new_chip(const char *part)
+{
+    static const struct { const char *name; unsigned char sig[3]; } parts[] = {
+        {"ATmega88", {0x1E, 0x93, 0x0A}}, {"ATmega88P", {0x1E, 0x93, 0x0F}},
+        {"ATmega168", {0x1E, 0x94, 0x06}}, {"ATmega168P", {0x1E, 0x94, 0x0B}},
+        {"ATmega328P", {0x1E, 0x95, 0x0F}}, {"ATtiny85", {0x1E, 0x93, 0x0B}}};
+    memset(&chip, 0xFF, sizeof chip);
+    for (unsigned i = 0; i < sizeof parts / sizeof parts[0]; i++)
+        if (strcmp(parts[i].name, part) == 0)
+            memcpy(chip.sig, parts[i].sig, 3);
+    /* factory fuses */
+    chip.lfuse = 0x62;
+    chip.hfuse = 0xD9;
+}
+
+static int open_serial(const char *serial)
+{
+    char serials[8][16], parts[8][16], path[64];
+    int count = read_devices(serials, parts, 8);
+    for (int i = 0; i < count; i++) {
+        if (strcmp(serials[i], serial) == 0) {
+            strcpy(serial_open, serial);
+            strcpy(device_part, parts[i]);
+            chip_path(path);
+            FILE *f = fopen(path, "rb");
+            if (!f || fread(&chip, sizeof chip, 1, f) != 1)
+                new_chip(parts[i]);
+            if (f)
+                fclose(f);
+            is_open = 1;
+            rx_len = 0;
+            return FT_OK;
+        }
+    }
+    return FT_DEVICE_NOT_FOUND;
+}
+
+int FT_OpenEx(const char *serial, int flags, int *handle)
+{
+    int status = open_serial(serial);
+    *handle = status == FT_OK ? 1 : 0;
+    return status;
+}
+
+int FT_Open(int index, int *handle)
+{
+    char serials[8][16], parts[8][16];
+    int count = read_devices(serials, parts, 8);
+    if (index < 0 || index >= count)
+        return FT_DEVICE_NOT_FOUND;
+    return FT_OpenEx(serials[index], 1, handle);
+}
+
+int FT_Close(int handle)
+{
+    char path[64];
+    if (!is_open)
+        return FT_INVALID_HANDLE;
+    chip_path(path);
+    FILE *f = fopen(path, "wb");
+    if (f) {
+        fwrite(&chip, sizeof chip, 1, f);
+        fclose(f);
+    }
+    is_open = 0;
+    return FT_OK;
+}
+
+int FT_ResetDevice(int handle) { return is_open ? FT_OK : FT_INVALID_HANDLE; }
+int FT_SetBaudRate(int handle, int baud) { return is_open ? FT_OK : FT_INVALID_HANDLE; }
+int FT_SetUSBParameters(int handle, int in, int out) { return is_open ? FT_OK : FT_INVALID_HANDLE; }
+
+int FT_SetBitMode(int handle, unsigned char new_mask, unsigned char mode)
+{
+    if (!is_open)
+        return FT_INVALID_HANDLE;
+    mask = new_mask;
+    return FT_OK;
+}
+
+int FT_GetBitMode(int handle, unsigned char *value)
+{
+    *value = pins;
+    return is_open ? FT_OK : FT_INVALID_HANDLE;
+}
+
+int FT_Purge(int handle, int which)
+{
+    rx_len = 0;
+    return is_open ? FT_OK : FT_INVALID_HANDLE;
+}
+
+static unsigned char read_result(void)
+{
+    int addr = cmd[1] << 8 | cmd[2];
+    switch (cmd[0]) {
+    case 0x30: return chip.sig[cmd[2] & 3];
+    case 0x50: return cmd[1] == 0x08 ? chip.efuse : chip.lfuse;
+    case 0x58: return cmd[1] == 0x08 ? chip.hfuse : chip.lock;
+    case 0x20: return chip.flash[(addr * 2) & 0x7FFF];
+    case 0x28: return chip.flash[(addr * 2 + 1) & 0x7FFF];
+    case 0xA0: return chip.eeprom[addr & 0x3FF];
+    case 0xF0: return 0; /* ready */
+    default: return cmd[2];
+    }
+}
+
+static void execute(void)
+{
+    int addr = cmd[1] << 8 | cmd[2];
+    if (cmd[0] == 0xAC && cmd[1] == 0x53) {
+        enabled = 1;
+        return;
+    }
+    if (!enabled)
+        return;
+    if (cmd[0] == 0xAC) {
+        switch (cmd[1]) {
+        case 0x80: memset(chip.flash, 0xFF, sizeof chip.flash); memset(chip.eeprom, 0xFF, sizeof chip.eeprom); break;
+        case 0xA0: chip.lfuse = cmd[3]; break;
+        case 0xA8: chip.hfuse = cmd[3]; break;
+        case 0xA4: chip.efuse = cmd[3]; break;
+        case 0xE0: chip.lock = cmd[3]; break;
+        }
+    } else if ((cmd[0] == 0x40 || cmd[0] == 0x48 || cmd[0] == 0xC1) && loads < 256) {
+        load_addr[loads] = addr;
+        load_hi[loads] = cmd[0] == 0x48 ? 1 : cmd[0] == 0xC1 ? 2 : 0;
+        load_val[loads++] = cmd[3];
+    } else if (cmd[0] == 0x4C || cmd[0] == 0xC2) {
+        for (int i = 0; i < loads; i++) {
+            if (load_hi[i] == 2)
+                chip.eeprom[load_addr[i] & 0x3FF] = load_val[i];
+            else
+                chip.flash[(load_addr[i] * 2 + load_hi[i]) & 0x7FFF] = load_val[i];
+        }
+        loads = 0;
+    } else if (cmd[0] == 0xC0) {
+        chip.eeprom[addr & 0x3FF] = cmd[3];
+    }
+}
+
+/* The chip shows bit k of its output byte while SCK is low before, and high after, rising edge k. */
+static unsigned char miso(void)
+{
+    unsigned char byte = out[bytepos];
+    int bit = bitcount;
+    if (pins & PIN_SCK) {
+        bit = bitcount - 1;
+        if (bitcount == 0) {
+            byte = out[(bytepos + 3) & 3];
+            bit = 7;
+        }
+    }
+    return (byte >> (7 - bit)) & 1 ? PIN_MISO : 0;
+}
+
+static void apply(unsigned char value)
+{
+    unsigned char old = pins;
+    pins = (unsigned char)((value & mask) | (pins & ~mask));
+    if ((pins & PIN_RST) || (pins & PIN_PWR)) {
+        /* not in programming mode: the next instruction starts afresh */
+        enabled = bitcount = bytepos = 0;
+        memset(out, 0, sizeof out);
+        return;
+    }
+    if (!(old & PIN_SCK) && (pins & PIN_SCK)) {
+        in_byte = (unsigned char)(in_byte << 1 | ((pins & PIN_MOSI) ? 1 : 0));
+        if (++bitcount == 8) {
+            cmd[bytepos] = in_byte;
+            bitcount = 0;
+            bytepos = (bytepos + 1) & 3;
+            if (bytepos == 1 || bytepos == 2)
+                out[bytepos] = cmd[bytepos - 1];
+            else if (bytepos == 3)
+                out[3] = read_result();
+            else {
+                execute();
+                out[0] = 0;
+            }
+        }
+    }
+}
+
+int FT_Write(int handle, unsigned char *buffer, int size, int *written)
+{
+    if (!is_open)
+        return FT_INVALID_HANDLE;
+    for (int i = 0; i < size; i++) {
+        if (rx_len < (int)sizeof rx)
+            rx[rx_len++] = (unsigned char)((pins & ~PIN_MISO) | miso());
+        apply(buffer[i]);
+    }
+    *written = size;
+    return FT_OK;
+}
+
+int FT_Read(int handle, unsigned char *buffer, int size, int *count)
+{
+    if (!is_open)
+        return FT_INVALID_HANDLE;
+    int n = size < rx_len ? size : rx_len;
+    memcpy(buffer, rx, n);
+    memmove(rx, rx + n, rx_len - n);
+    rx_len -= n;
+    *count = n;
+    return FT_OK;
 }
