@@ -206,8 +206,8 @@ static void execute(void)
         load_val[loads++] = cmd[3];
     } else if (cmd[0] == 0x4C || cmd[0] == 0xC2) {
         for (int i = 0; i < loads; i++) {
-            if (load_hi[i] == 2)
-                chip.eeprom[load_addr[i] & 0x3FF] = load_val[i];
+            if (load_hi[i] == 2) /* EEPROM pages are 4 bytes: the load gives the byte in the page */
+                chip.eeprom[((addr & ~3) | (load_addr[i] & 3)) & 0x3FF] = load_val[i];
             else
                 chip.flash[(load_addr[i] * 2 + load_hi[i]) & 0x7FFF] = load_val[i];
         }
