@@ -64,4 +64,20 @@ Public Class Form1Tests
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
+    <Fact>
+    Public Sub ChoosingAnAdapterReadsSignatureAndFusesInHvMode()
+        IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000002 ATtiny85"})
+        IO.File.Delete("FT000002.chip")
+        Using form As New Form1()
+            form.Show()
+            form.Mode_HVSP.Checked = True
+            form.FT232RL_Serial.Items.Add("FT000002")
+            form.FT232RL_Serial.SelectedIndex = 0
+            Assert.Equal("1E 93 B", form.SignatureRead.Text)
+            Assert.True(form.ATtiny85.Checked)
+            Assert.Equal("D9 62 FF", form.FuseRead.Text.Trim())
+        End Using
+        IO.File.Delete("ftd2xx-devices.txt")
+    End Sub
+
 End Class

@@ -217,6 +217,79 @@ static void execute(void)
     }
 }
 
+/* High-voltage serial programming (ATtiny85), active while the adapter's mask leaves SDO (D5)
+ * an input: 11-bit frames clocked by SCI (D2) rising edges, a start bit, SDI (D6) and SII (D3)
+ * MSB first, two stop bits. SDO shows the byte a read instruction prepared in the frame before,
+ * MSB after the start edge, and is high (ready) between frames. */
+#define PIN_SCI 0x04
+#define PIN_SII 0x08
+#define PIN_SDO 0x20
+static int hv_pos, hv_cmd, hv_addr_lo, hv_addr_hi, hv_data_lo, hv_data_hi;
+static unsigned char hv_sdi, hv_sii, hv_out, hv_next;
+
+static void hv_process(void)
+{
+    int addr = hv_addr_hi << 8 | hv_addr_lo;
+    switch (hv_sii) {
+    case 0x4C: hv_cmd = hv_sdi; break;
+    case 0x0C: hv_addr_lo = hv_sdi; break;
+    case 0x1C: hv_addr_hi = hv_sdi; break;
+    case 0x2C: hv_data_lo = hv_sdi; break;
+    case 0x3C: hv_data_hi = hv_sdi; break;
+    case 0x7D: /* latch a word into the page buffer */
+        if (loads < 255) {
+            load_addr[loads] = hv_addr_lo; load_hi[loads] = 0; load_val[loads++] = hv_data_lo;
+            load_addr[loads] = hv_addr_lo; load_hi[loads] = 1; load_val[loads++] = hv_data_hi;
+        }
+        break;
+    case 0x6D: if (hv_cmd == 0x11) chip.eeprom[addr & 0x3FF] = hv_data_lo; break;
+    case 0x64:
+        if (hv_cmd == 0x80) {
+            memset(chip.flash, 0xFF, sizeof chip.flash);
+            memset(chip.eeprom, 0xFF, sizeof chip.eeprom);
+        } else if (hv_cmd == 0x10) {
+            for (int i = 0; i < loads; i++)
+                chip.flash[(((hv_addr_hi << 8) | load_addr[i]) * 2 + load_hi[i]) & 0x7FFF] = load_val[i];
+            loads = 0;
+        } else if (hv_cmd == 0x40)
+            chip.lfuse = hv_data_lo;
+        break;
+    case 0x74: if (hv_cmd == 0x40) chip.hfuse = hv_data_lo; break;
+    case 0x66: if (hv_cmd == 0x40) chip.efuse = hv_data_lo; break;
+    case 0x68:
+        hv_next = hv_cmd == 0x02 ? chip.flash[(addr * 2) & 0x7FFF] : hv_cmd == 0x03 ? chip.eeprom[addr & 0x3FF]
+                : hv_cmd == 0x04 ? chip.lfuse : hv_cmd == 0x08 ? chip.sig[hv_addr_lo & 3] : 0;
+        break;
+    case 0x78: hv_next = hv_cmd == 0x02 ? chip.flash[(addr * 2 + 1) & 0x7FFF] : chip.lock; break;
+    case 0x7A: hv_next = chip.hfuse; break;
+    case 0x6A: hv_next = chip.efuse; break;
+    }
+}
+
+static unsigned char sdo(void)
+{
+    if (hv_pos == 0)
+        return PIN_SDO; /* ready */
+    int bit = hv_pos - 1;
+    return bit <= 7 && ((hv_out >> (7 - bit)) & 1) ? PIN_SDO : 0;
+}
+
+static void hv_apply(unsigned char old)
+{
+    if ((old & PIN_SCI) || !(pins & PIN_SCI))
+        return;
+    if (hv_pos >= 1 && hv_pos <= 8) {
+        hv_sdi = (unsigned char)(hv_sdi << 1 | ((pins & PIN_MOSI) ? 1 : 0));
+        hv_sii = (unsigned char)(hv_sii << 1 | ((pins & PIN_SII) ? 1 : 0));
+    }
+    if (++hv_pos == 11) {
+        hv_process();
+        hv_pos = 0;
+        hv_out = hv_next;
+        hv_next = 0;
+    }
+}
+
 /* The chip shows bit k of its output byte while SCK is low before, and high after, rising edge k. */
 static unsigned char miso(void)
 {
@@ -236,6 +309,10 @@ static void apply(unsigned char value)
 {
     unsigned char old = pins;
     pins = (unsigned char)((value & mask) | (pins & ~mask));
+    if (!(mask & PIN_SDO)) {
+        hv_apply(old);
+        return;
+    }
     if ((pins & PIN_RST) || (pins & PIN_PWR)) {
         /* not in programming mode: the next instruction starts afresh */
         enabled = bitcount = bytepos = 0;
@@ -266,7 +343,8 @@ int FT_Write(int handle, unsigned char *buffer, int size, int *written)
         return FT_INVALID_HANDLE;
     for (int i = 0; i < size; i++) {
         if (rx_len < (int)sizeof rx)
-            rx[rx_len++] = (unsigned char)((pins & ~PIN_MISO) | miso());
+            rx[rx_len++] = !(mask & PIN_SDO) ? (unsigned char)((pins & ~PIN_SDO) | sdo())
+                                             : (unsigned char)((pins & ~PIN_MISO) | miso());
         apply(buffer[i]);
     }
     *written = size;
