@@ -65,6 +65,33 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub WritingFusesFlashAndEepromInHvModeLeavesThemOnTheChip()
+        IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000002 ATtiny85"})
+        IO.File.Delete("FT000002.chip")
+        IO.Directory.CreateDirectory("firm")
+        IO.File.WriteAllLines("firm/test.HEX", {":10000000000102030405060708090A0B0C0D0E0F78", ":00000001FF"})
+        IO.File.WriteAllLines("firm/test.EEP", {":040000001122334452", ":00000001FF"})
+        Using form As New Form1()
+            form.Show()
+            form.Mode_HVSP.Checked = True
+            form.FT232RL_Serial.Items.Add("FT000002")
+            form.FT232RL_Serial.SelectedIndex = 0
+            form.FirmwareFolder.Text = IO.Path.GetFullPath("firm")
+            form.FlashProgram.Text = "test.HEX"
+            form.EEPROMData.Text = "test.EEP"
+            form.CheckBox_Fuse.Checked = True
+            Dim shown = Answer.Messages(Sub() GetType(Form1).GetMethod("Firm_write_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.Firm_write, EventArgs.Empty}))
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.MsgwriteSuccess}, shown)
+        End Using
+        Dim chip = IO.File.ReadAllBytes("FT000002.chip")
+        ' Signature, then low, high, extended fuse and lock; flash from byte 7; EEPROM after 32 KB of flash.
+        Assert.Equal({&HE1, &H5D, &HFF}, chip.Skip(3).Take(3).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal(Enumerable.Range(0, 16).Concat({255}).ToArray(), chip.Skip(7).Take(17).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal({&H11, &H22, &H33, &H44, 255}, chip.Skip(7 + 32768).Take(5).Select(Function(b) CInt(b)).ToArray())
+        IO.File.Delete("ftd2xx-devices.txt")
+    End Sub
+
+    <Fact>
     Public Sub ChoosingAnAdapterReadsSignatureAndFusesInHvMode()
         IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000002 ATtiny85"})
         IO.File.Delete("FT000002.chip")
