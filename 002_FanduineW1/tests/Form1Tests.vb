@@ -107,4 +107,43 @@ Public Class Form1Tests
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
+    <Fact>
+    Public Sub DeviceAndFuseRevisionButtonsFillTheFuseBoxes()
+        Using form As New Form1()
+            form.ATmega328P.Checked = True
+            form.Fuse_Rev7.Checked = True
+            Assert.Equal({"DD", "F2", "FD"}, {form.HFuse.Text, form.LFuse.Text, form.EFuse.Text})
+            form.ATtiny85.Checked = True
+            Assert.Equal({"5D", "E1", "FF"}, {form.HFuse.Text, form.LFuse.Text, form.EFuse.Text})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoAdapterCorruptHexBadFuseAndSilentChipGiveTheirMessagesAndStop()
+        IO.File.Delete("ftd2xx-devices.txt")
+        IO.Directory.CreateDirectory("bad")
+        IO.File.WriteAllLines("bad/bad.HEX", {":10000000ZZ"})
+        Using form As New Form1()
+            form.Show()
+            Dim click = Sub(name As String, control As Object) GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {control, EventArgs.Empty})
+            Assert.Equal({Global.FanduineW1.My.Resources.ErrConnectFT232RL}, Answer.Messages(Sub() click("FT232RL_Serial_Clicked", form.FT232RL_Serial)))
+
+            IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P", "FT000003 none"})
+            form.FT232RL_Serial.Items.AddRange({"A1B2C3D4", "FT000003"})
+            form.FT232RL_Serial.SelectedIndex = 0
+            form.FirmwareFolder.Text = IO.Path.GetFullPath("bad")
+            form.FlashProgram.Text = "bad.HEX"
+            form.CheckBox_Fuse.Checked = False
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrReadFlashFile}, Answer.Messages(Sub() click("Firm_write_Click", form.Firm_write)))
+
+            form.CheckBox_Fuse.Checked = True
+            form.HFuse.Text = "XYZ"
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrInputFuse}, Answer.Messages(Sub() click("Firm_write_Click", form.Firm_write)))
+
+            Dim shown = Answer.Messages(Sub() form.FT232RL_Serial.SelectedIndex = 1)
+            Assert.Equal({Global.FanduineW1.My.Resources.ErrPrepairAVR}, shown)
+        End Using
+        IO.File.Delete("ftd2xx-devices.txt")
+    End Sub
+
 End Class

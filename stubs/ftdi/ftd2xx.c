@@ -1,7 +1,8 @@
 /* Stand-in for FTDI's FTD2XX.DLL with an AVR chip on the adapter's pins, loaded by Mono through
  * the dllmap in FanduineW1.exe.config.
  * Adapters: ftd2xx-devices.txt in the current folder, one a line: "<serial number> <part>", part
- * being ATmega88, ATmega88P, ATmega168, ATmega168P, ATmega328P or ATtiny85; with none, listing
+ * being ATmega88, ATmega88P, ATmega168, ATmega168P, ATmega328P or ATtiny85, or "none" for an
+ * adapter with no chip that answers; with no adapter at all, listing
  * fails with FT_DEVICE_NOT_FOUND, as with no adapter plugged in. The chip's fuses, lock, flash and
  * EEPROM are kept in <serial number>.chip in the same folder, so a later run reads them back.
  * Synchronous bit-bang: each written byte sets the output pins; the byte read back for it is the
@@ -293,6 +294,8 @@ static void hv_apply(unsigned char old)
 /* The chip shows bit k of its output byte while SCK is low before, and high after, rising edge k. */
 static unsigned char miso(void)
 {
+    if (strcmp(device_part, "none") == 0)
+        return PIN_MISO;
     unsigned char byte = out[bytepos];
     int bit = bitcount;
     if (pins & PIN_SCK) {
