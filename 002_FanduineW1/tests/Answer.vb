@@ -1,4 +1,5 @@
-' Runs an action the way a user answers its message boxes: Yes to a question, OK to a notice.
+' Runs an action the way a user answers its message boxes: Yes to a question, OK to a notice;
+' any other modal window (a folder dialog) is cancelled.
 Friend Module Answer
 
     Function Messages(action As Action) As List(Of String)
@@ -16,6 +17,9 @@ Friend Module Answer
                                         box.DialogResult = DialogResult.Yes
                                     End If
                                 End Sub, Action))
+                        Next
+                        For Each other As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.GetType().Name <> "MessageBoxForm").ToList()
+                            other.BeginInvoke(CType(Sub() If other.Visible Then other.DialogResult = DialogResult.Cancel, Action))
                         Next
                     Catch ex As Exception
                     End Try

@@ -146,4 +146,17 @@ Public Class Form1Tests
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
+    <Fact>
+    Public Sub FirmwareFolderFindsTheHexAndEepFiles()
+        IO.Directory.CreateDirectory("found")
+        IO.File.WriteAllText("found/prog.HEX", ":00000001FF")
+        IO.File.WriteAllText("found/data.EEP", ":00000001FF")
+        Using form As New Form1()
+            form.Show()
+            form.FirmwareFolder.Text = IO.Path.GetFullPath("found")
+            Answer.Messages(Sub() GetType(Form1).GetMethod("FirmFolder_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.FirmFolder_Button, EventArgs.Empty}))
+            Assert.Equal({"prog.HEX", "data.EEP"}, {form.FlashProgram.Text, form.EEPROMData.Text})
+        End Using
+    End Sub
+
 End Class
