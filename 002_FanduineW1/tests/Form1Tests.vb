@@ -17,94 +17,77 @@ Public Class Form1Tests
         IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P", "FT000002 ATtiny85"})
         Using form As New Form1()
             form.Show()
-            GetType(Form1).GetMethod("FT232RL_Serial_Clicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.FT232RL_Serial, EventArgs.Empty})
+            Click(form, "FT232RL_Serial_Clicked", form.FT232RL_Serial)
             Assert.Equal({"A1B2C3D4", "FT000002"}, form.FT232RL_Serial.Items.Cast(Of String)().Select(Function(s) s.Trim()).ToArray())
+        End Using
+        IO.File.Delete("ftd2xx-devices.txt")
+    End Sub
+
+    ' Chooses the stand-in adapter's only entry, as a user does, in LV or HV mode.
+    Private Function OpenOnAdapter(serial As String, part As String, hv As Boolean) As Form1
+        IO.File.WriteAllLines("ftd2xx-devices.txt", {serial & " " & part})
+        IO.File.Delete(serial & ".chip")
+        Dim form As New Form1()
+        form.Show()
+        form.Mode_HVSP.Checked = hv
+        form.FT232RL_Serial.Items.Add(serial)
+        form.FT232RL_Serial.SelectedIndex = 0
+        Return form
+    End Function
+
+    Private Sub ReadsSignatureAndFuses(serial As String, part As String, hv As Boolean, signature As String, device As Func(Of Form1, RadioButton))
+        Using form = OpenOnAdapter(serial, part, hv)
+            Assert.Equal(signature, form.SignatureRead.Text)
+            Assert.True(device(form).Checked)
+            Assert.Equal("D9 62 FF", form.FuseRead.Text.Trim())
         End Using
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
     <Fact>
     Public Sub ChoosingAnAdapterReadsSignatureAndFusesInLvMode()
-        IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P"})
-        IO.File.Delete("A1B2C3D4.chip")
-        Using form As New Form1()
-            form.Show()
-            form.FT232RL_Serial.Items.Add("A1B2C3D4")
-            form.FT232RL_Serial.SelectedIndex = 0
-            Assert.Equal("1E 95 F", form.SignatureRead.Text)
-            Assert.True(form.ATmega328P.Checked)
-            Assert.Equal("D9 62 FF", form.FuseRead.Text.Trim())
+        ReadsSignatureAndFuses("A1B2C3D4", "ATmega328P", False, "1E 95 F", Function(f) f.ATmega328P)
+    End Sub
+
+    <Fact>
+    Public Sub ChoosingAnAdapterReadsSignatureAndFusesInHvMode()
+        ReadsSignatureAndFuses("FT000002", "ATtiny85", True, "1E 93 B", Function(f) f.ATtiny85)
+    End Sub
+
+    ' Writes fuses, a 16-byte HEX and a 4-byte EEP; the chip then holds exactly them.
+    Private Sub WritesFusesFlashAndEeprom(serial As String, part As String, hv As Boolean, fuses As Integer())
+        IO.Directory.CreateDirectory("firm")
+        IO.File.WriteAllLines("firm/test.HEX", {":10000000000102030405060708090A0B0C0D0E0F78", ":00000001FF"})
+        IO.File.WriteAllLines("firm/test.EEP", {":040000001122334452", ":00000001FF"})
+        Using form = OpenOnAdapter(serial, part, hv)
+            form.FirmwareFolder.Text = IO.Path.GetFullPath("firm")
+            form.FlashProgram.Text = "test.HEX"
+            form.EEPROMData.Text = "test.EEP"
+            form.CheckBox_Fuse.Checked = True
+            Dim shown = Answer.Messages(Sub() Click(form, "Firm_write_Click", form.Firm_write))
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.MsgwriteSuccess}, shown)
         End Using
+        Dim chip = IO.File.ReadAllBytes(serial & ".chip")
+        ' Signature, then low, high, extended fuse and lock; flash from byte 7; EEPROM after 32 KB of flash.
+        Assert.Equal(fuses, chip.Skip(3).Take(3).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal(Enumerable.Range(0, 16).Concat({255}).ToArray(), chip.Skip(7).Take(17).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal({&H11, &H22, &H33, &H44, 255}, chip.Skip(7 + 32768).Take(5).Select(Function(b) CInt(b)).ToArray())
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
     <Fact>
     Public Sub WritingFusesFlashAndEepromInLvModeLeavesThemOnTheChip()
-        IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P"})
-        IO.File.Delete("A1B2C3D4.chip")
-        IO.Directory.CreateDirectory("firm")
-        IO.File.WriteAllLines("firm/test.HEX", {":10000000000102030405060708090A0B0C0D0E0F78", ":00000001FF"})
-        IO.File.WriteAllLines("firm/test.EEP", {":040000001122334452", ":00000001FF"})
-        Using form As New Form1()
-            form.Show()
-            form.FT232RL_Serial.Items.Add("A1B2C3D4")
-            form.FT232RL_Serial.SelectedIndex = 0
-            form.FirmwareFolder.Text = IO.Path.GetFullPath("firm")
-            form.FlashProgram.Text = "test.HEX"
-            form.EEPROMData.Text = "test.EEP"
-            form.CheckBox_Fuse.Checked = True
-            Dim shown = Answer.Messages(Sub() GetType(Form1).GetMethod("Firm_write_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.Firm_write, EventArgs.Empty}))
-            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.MsgwriteSuccess}, shown)
-        End Using
-        Dim chip = IO.File.ReadAllBytes("A1B2C3D4.chip")
-        ' Signature, then low, high, extended fuse and lock; flash from byte 7; EEPROM after 32 KB of flash.
-        Assert.Equal({&HF7, &HDD, &HFD}, chip.Skip(3).Take(3).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal(Enumerable.Range(0, 16).Concat({255}).ToArray(), chip.Skip(7).Take(17).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal({&H11, &H22, &H33, &H44, 255}, chip.Skip(7 + 32768).Take(5).Select(Function(b) CInt(b)).ToArray())
-        IO.File.Delete("ftd2xx-devices.txt")
+        WritesFusesFlashAndEeprom("A1B2C3D4", "ATmega328P", False, {&HF7, &HDD, &HFD})
     End Sub
 
     <Fact>
     Public Sub WritingFusesFlashAndEepromInHvModeLeavesThemOnTheChip()
-        IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000002 ATtiny85"})
-        IO.File.Delete("FT000002.chip")
-        IO.Directory.CreateDirectory("firm")
-        IO.File.WriteAllLines("firm/test.HEX", {":10000000000102030405060708090A0B0C0D0E0F78", ":00000001FF"})
-        IO.File.WriteAllLines("firm/test.EEP", {":040000001122334452", ":00000001FF"})
-        Using form As New Form1()
-            form.Show()
-            form.Mode_HVSP.Checked = True
-            form.FT232RL_Serial.Items.Add("FT000002")
-            form.FT232RL_Serial.SelectedIndex = 0
-            form.FirmwareFolder.Text = IO.Path.GetFullPath("firm")
-            form.FlashProgram.Text = "test.HEX"
-            form.EEPROMData.Text = "test.EEP"
-            form.CheckBox_Fuse.Checked = True
-            Dim shown = Answer.Messages(Sub() GetType(Form1).GetMethod("Firm_write_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.Firm_write, EventArgs.Empty}))
-            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.MsgwriteSuccess}, shown)
-        End Using
-        Dim chip = IO.File.ReadAllBytes("FT000002.chip")
-        ' Signature, then low, high, extended fuse and lock; flash from byte 7; EEPROM after 32 KB of flash.
-        Assert.Equal({&HE1, &H5D, &HFF}, chip.Skip(3).Take(3).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal(Enumerable.Range(0, 16).Concat({255}).ToArray(), chip.Skip(7).Take(17).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal({&H11, &H22, &H33, &H44, 255}, chip.Skip(7 + 32768).Take(5).Select(Function(b) CInt(b)).ToArray())
-        IO.File.Delete("ftd2xx-devices.txt")
+        WritesFusesFlashAndEeprom("FT000002", "ATtiny85", True, {&HE1, &H5D, &HFF})
     End Sub
 
-    <Fact>
-    Public Sub ChoosingAnAdapterReadsSignatureAndFusesInHvMode()
-        IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000002 ATtiny85"})
-        IO.File.Delete("FT000002.chip")
-        Using form As New Form1()
-            form.Show()
-            form.Mode_HVSP.Checked = True
-            form.FT232RL_Serial.Items.Add("FT000002")
-            form.FT232RL_Serial.SelectedIndex = 0
-            Assert.Equal("1E 93 B", form.SignatureRead.Text)
-            Assert.True(form.ATtiny85.Checked)
-            Assert.Equal("D9 62 FF", form.FuseRead.Text.Trim())
-        End Using
-        IO.File.Delete("ftd2xx-devices.txt")
+    ' Runs one of Form1's private event handlers as its control's event would.
+    Private Sub Click(form As Form1, handler As String, control As Object)
+        GetType(Form1).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {control, EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -125,8 +108,7 @@ Public Class Form1Tests
         IO.File.WriteAllLines("bad/bad.HEX", {":10000000ZZ"})
         Using form As New Form1()
             form.Show()
-            Dim click = Sub(name As String, control As Object) GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {control, EventArgs.Empty})
-            Assert.Equal({Global.FanduineW1.My.Resources.ErrConnectFT232RL}, Answer.Messages(Sub() click("FT232RL_Serial_Clicked", form.FT232RL_Serial)))
+            Assert.Equal({Global.FanduineW1.My.Resources.ErrConnectFT232RL}, Answer.Messages(Sub() Click(form, "FT232RL_Serial_Clicked", form.FT232RL_Serial)))
 
             IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P", "FT000003 none"})
             form.FT232RL_Serial.Items.AddRange({"A1B2C3D4", "FT000003"})
@@ -134,11 +116,11 @@ Public Class Form1Tests
             form.FirmwareFolder.Text = IO.Path.GetFullPath("bad")
             form.FlashProgram.Text = "bad.HEX"
             form.CheckBox_Fuse.Checked = False
-            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrReadFlashFile}, Answer.Messages(Sub() click("Firm_write_Click", form.Firm_write)))
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrReadFlashFile}, Answer.Messages(Sub() Click(form, "Firm_write_Click", form.Firm_write)))
 
             form.CheckBox_Fuse.Checked = True
             form.HFuse.Text = "XYZ"
-            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrInputFuse}, Answer.Messages(Sub() click("Firm_write_Click", form.Firm_write)))
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrInputFuse}, Answer.Messages(Sub() Click(form, "Firm_write_Click", form.Firm_write)))
 
             Dim shown = Answer.Messages(Sub() form.FT232RL_Serial.SelectedIndex = 1)
             Assert.Equal({Global.FanduineW1.My.Resources.ErrPrepairAVR}, shown)
@@ -154,7 +136,7 @@ Public Class Form1Tests
         Using form As New Form1()
             form.Show()
             form.FirmwareFolder.Text = IO.Path.GetFullPath("found")
-            Answer.Messages(Sub() GetType(Form1).GetMethod("FirmFolder_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.FirmFolder_Button, EventArgs.Empty}))
+            Answer.Messages(Sub() Click(form, "FirmFolder_Click", form.FirmFolder_Button))
             Assert.Equal({"prog.HEX", "data.EEP"}, {form.FlashProgram.Text, form.EEPROMData.Text})
         End Using
     End Sub
