@@ -10,8 +10,10 @@ fi
 gcc -shared -fPIC -o stubs/serialboard/libptyioctl.so stubs/serialboard/ptyioctl.c -ldl &&
 gcc -shared -fPIC -o stubs/speedfan/libkernel32.so stubs/speedfan/kernel32.c -lrt &&
 gcc -shared -fPIC -o stubs/ftdi/libftd2xx.so stubs/ftdi/ftd2xx.c &&
+gcc -shared -fPIC -o stubs/gpu/libgpu.so stubs/gpu/gpu.c &&
 dotnet build -v q -nologo FanduinaV3.slnx || { echo "0 passed, 1 failed"; exit 1; }
 export LD_PRELOAD="$PWD/stubs/serialboard/libptyioctl.so"
+export MONO_PATH="$PWD/stubs/wmi/bin/Debug/net48"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0
 for dll in */tests/bin/Debug/net48/*.Tests.dll; do

@@ -314,14 +314,10 @@ namespace FanduinaV3CS
                                 rValue = GetGpuTemperatureDll64(ref FanSpeedRPMConsts, ref MemoryTempConsts, ref CoreTempConsts);
                             }
 
-                            // i counts only successful readings and is used as the value index, so
-                            // after a failed card the next reading lands on an earlier card's
-                            // slot.
                             if (rValue == 0)
                             {
                                 e.ExThermoValue[i] = (double)FanSpeedRPMConsts;
                                 e.Success = true;
-                                i++;
                             }
                         }
                         else if (str.ToUpper().Trim() == "ATI TECHNOLOGIES INC." || str.Trim() == "Advanced Micro Devices, Inc.")
@@ -334,7 +330,6 @@ namespace FanduinaV3CS
                                 {
                                     e.ExThermoValue[i] = (double)CoreTemp;
                                     e.Success = true;
-                                    i++;
                                 }
                                 FanduinaAtiTemp.ATITemp.deinit();
                             }
@@ -343,11 +338,10 @@ namespace FanduinaV3CS
                     catch
                     {
                     }
-
+                    // i is this card's entry, read or not.
+                    i++;
                 }
 
-                // ExThermoCount is the number of successful readings, which can be lower than the
-                // number of names added.
                 e.ExThermoCount = i;
             }
             catch
