@@ -8,14 +8,14 @@ namespace FanduinaV3CS.Tests
     // The controller's Config dialog, opened by its Config button on the simulated board.
     public class ConfigDialogTests
     {
-        private static FicConfigDialog OpenDialog(FanduinoInterface fic)
+        internal static FicConfigDialog OpenDialog(FanduinoInterface fic)
         {
             Harness.Poll(fic, 700);
             Harness.Call(fic, "buttonConfig_Click", null, EventArgs.Empty);
             return fic.FicDialog;
         }
 
-        private static T[] Rows<T>(FicConfigDialog dialog, string name)
+        internal static T[] Rows<T>(FicConfigDialog dialog, string name)
         {
             return Harness.Field<T[]>(dialog, name);
         }

@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -11,7 +10,7 @@ namespace FanduinaV3CS.Tests
     // stubs/hardwaremonitor.
     public class WmiSourceTests
     {
-        private static readonly string Stubs = Path.GetFullPath("../../../../../stubs");
+        private static readonly string Stubs = ExternalProgramTests.Stubs;
         private static readonly string Wmi = Path.Combine(Path.GetTempPath(), "WMI");
 
         // Describes the objects of a WMI class to the WMI stand-in.
@@ -31,9 +30,7 @@ namespace FanduinaV3CS.Tests
                 "Name=\"AMD Radeon RX 580\"\nAdapterCompatibility=\"Advanced Micro Devices, Inc.\"\nVideoProcessor=\"AMD Radeon\"\nTemperature=55");
             using (FanduinoInterface fic = Harness.ConnectVrt(0))
             {
-                Harness.Poll(fic, 700);
-                Harness.Call(fic, "buttonConfig_Click", null, EventArgs.Empty);
-                FicConfigDialogExThermo source = Harness.Field<FicConfigDialogExThermo[]>(fic.FicDialog, "exThermo")[3];
+                FicConfigDialogExThermo source = ConfigDialogTests.Rows<FicConfigDialogExThermo>(ConfigDialogTests.OpenDialog(fic), "exThermo")[3];
                 source.ExThermoType = 2;
                 ComboBox list = Harness.Field<ComboBox>(source, "exThermoName");
                 Harness.Call(source, "exTempName_Click", null, EventArgs.Empty);
@@ -71,15 +68,7 @@ namespace FanduinaV3CS.Tests
                 "  Load 12 CPU Total", "  Temperature 50 CPU Core #2", "HDD /hdd/0 Disk 1", "  Temperature 38 Temperature" });
             Harness.SetField(typeof(FanduinaSettings), tool + "Path", Stubs + "/hardwaremonitor/" + tool);
             Harness.SetField(typeof(ExThermoClass), flag + "Started", false);
-            ExThermoEnumArgs args = new ExThermoEnumArgs(9, softType);
-            ExThermoClass.ExThermoEnumRequest(true, ref args);
-            for (int i = 0; i < 50 && !args.Success; i++)
-            {
-                System.Threading.Thread.Sleep(100);
-                ExThermoClass.ExThermoEnumRequest(true, ref args);
-            }
-            Process.Start("pkill", "-f stubs/hardwaremonitor/" + tool).WaitForExit();
-            File.Delete(Stubs + "/hardwaremonitor/" + tool + ".input");
+            ExThermoEnumArgs args = ExternalProgramTests.ReadFromStartedTool(softType, "hardwaremonitor/" + tool);
             Assert.Equal(new[] { "Intel Core i5 CPU Core #1", "Intel Core i5 CPU Core #2", "Intel Core i5 Core Mean", "Intel Core i5 Core Max", "Disk 1 Temperature" },
                 args.ExThermoName.Cast<string>());
             Assert.Equal(new[] { 40.0, 50.0, 45.0, 50.0, 38.0 }, args.ExThermoValue.Cast<double>());
