@@ -68,7 +68,12 @@ static int adapters(void)
 int ADL_Main_Control_Create(void *(*alloc)(int), int enumConnected) { return adapters() > 0 ? 0 : -1; }
 int ADL_Main_Control_Destroy(void) { return 0; }
 int ADL_Adapter_NumberOfAdapters_Get(int *count) { *count = adapters(); return 0; }
-int ADL_Adapter_Active_Get(int index, int *status) { *status = index < adapters(); return 0; }
+int ADL_Adapter_Active_Get(int index, int *status)
+{
+    double t;
+    *status = card(AMD, index, &t);
+    return 0;
+}
 
 int ADL_Overdrive5_Temperature_Get(int index, int thermalController, ADLTemperature *temperature)
 {

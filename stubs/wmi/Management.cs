@@ -57,11 +57,12 @@ namespace System.Management
                 file = Directory.Exists(file) ? Directory.EnumerateFileSystemEntries(file).FirstOrDefault(f => string.Equals(Path.GetFileName(f), part, StringComparison.OrdinalIgnoreCase)) : null;
                 if (file == null) return new ManagementObjectCollection(found);
             }
-            var conditions = Regex.Matches(from.Groups[2].Value, @"(\w+)\s*(=|!=|<>)\s*'((?:[^'\\]|\\.)*)'").Cast<Match>().ToList();
+            var conditions = Regex.Matches(from.Groups[2].Value, @"(\w+)\s*(=|!=|<>)\s*'((?:[^'\\]|\\.)*)'").Cast<Match>()
+                .Select(c => new { Property = c.Groups[1].Value, Text = Regex.Replace(c.Groups[3].Value, @"\\(.)", "$1"), Equal = c.Groups[2].Value == "=" }).ToList();
             foreach (string block in Regex.Split(File.ReadAllText(file).Trim(), @"\r?\n\s*\r?\n"))
             {
                 var mo = new ManagementObject(block);
-                if (conditions.All(c => string.Equals(mo.Text(c.Groups[1].Value), Regex.Replace(c.Groups[3].Value, @"\\(.)", "$1"), StringComparison.OrdinalIgnoreCase) == (c.Groups[2].Value == "=")))
+                if (conditions.All(c => string.Equals(mo.Text(c.Property), c.Text, StringComparison.OrdinalIgnoreCase) == c.Equal))
                     found.Add(mo);
             }
             return new ManagementObjectCollection(found);
