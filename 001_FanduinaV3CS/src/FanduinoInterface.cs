@@ -2132,7 +2132,7 @@ namespace FanduinaV3CS
             }
 
             //ファイルパス
-            logFilePt = logPath + "\\" + logFileName;
+            logFilePt = Path.Combine(logPath, logFileName);
 
             //ファイル　新規の場合
             if (!File.Exists(logFilePt))

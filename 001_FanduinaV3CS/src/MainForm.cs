@@ -712,7 +712,7 @@ namespace FanduinaV3CS
             if (e.AlarmBySound == true)
             {
                 //音を鳴らす
-                System.Media.SoundPlayer player = new System.Media.SoundPlayer("Settings\\chime02.wav");
+                System.Media.SoundPlayer player = new System.Media.SoundPlayer(Path.Combine("Settings", "chime02.wav"));
                 // Play is asynchronous. The player is disposed straight after the call.
                 player.Play();
                 player.Dispose();
@@ -734,7 +734,7 @@ namespace FanduinaV3CS
             if (e.AlarmBySound == true)
             {
                 //音を鳴らす
-                System.Media.SoundPlayer player = new System.Media.SoundPlayer("Settings\\chime01.wav");
+                System.Media.SoundPlayer player = new System.Media.SoundPlayer(Path.Combine("Settings", "chime01.wav"));
                 player.Play();
                 player.Dispose();
             }

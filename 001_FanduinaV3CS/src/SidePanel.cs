@@ -97,7 +97,7 @@ namespace FanduinaV3CS
 		
 			// ロゴの読み込み設定
 			Bitmap logoBmp; 
-			logoBmp = new Bitmap(@"Settings\Logo.bmp");
+			logoBmp = new Bitmap(Path.Combine("Settings", "Logo.bmp"));
 			Color logoBgColor = logoBmp.GetPixel(0,0);
 			logoBmp.MakeTransparent(logoBgColor);
 

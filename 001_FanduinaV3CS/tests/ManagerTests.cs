@@ -90,10 +90,15 @@ namespace FanduinaV3CS.Tests
         }
 
         [Fact]
-        public void StalledFanAndHotSensorRaiseAlarms()
+        public void StalledFanAndHotSensorRaiseAlarmsWithBalloonAndChime()
         {
-            using (FanduinoInterface fic = Harness.ConnectVrt(0))
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
             {
+                main.Show();
+                FanduinoInterface fic = MainForm.Fic[0];
+                fic.PortName = "VRT0";
+                fic.PortConnect();
                 Harness.Poll(fic, 20);
                 fic.FanCount = 1;
                 fic.ThmCount = 1;
@@ -106,10 +111,13 @@ namespace FanduinaV3CS.Tests
                 AlarmThmEventArgs thmAlarm = null;
                 fic.AlarmFanEvent += (s, e) => fanAlarm = e;
                 fic.AlarmThmEvent += (s, e) => thmAlarm = e;
+                // The main window's handlers show the balloon and play the chimes (AlarmBySound is on).
                 Harness.Call(fic, "timerAlarm_Tick", null, EventArgs.Empty);
                 FanduinaSettings.FicProp[0] = new FicPropStruct();
                 Assert.Equal(0, fanAlarm.FanNum);
                 Assert.Equal(30, thmAlarm.ThmAlarm);
+                Assert.Equal("Controller0 Thm1 OverHeat !", Harness.Field<NotifyIcon>(main, "notifyIconFanduina").BalloonTipText);
+                MainForm.SidePanel.Dispose();
             }
         }
 
@@ -120,13 +128,16 @@ namespace FanduinaV3CS.Tests
             {
                 Harness.Poll(fic, 700);
                 FanduinaSettings.FicProp[0].LogEnable = true;
+                // Two ticks: one header, then one line a tick.
+                Harness.Call(fic, "timerLog_Tick", null, EventArgs.Empty);
                 Harness.Call(fic, "timerLog_Tick", null, EventArgs.Empty);
                 FanduinaSettings.FicProp[0].LogEnable = false;
                 string log = "LogFiles/Log-" + DateTime.Now.ToString("yyyy-MM-dd") + "-0-F0.00.txt";
                 string[] lines = File.ReadAllLines(log);
                 File.Delete(log);
                 Assert.StartsWith(DateTime.Now.ToString("yyyy-MM-dd") + ",Thm1", lines[0]);
-                Assert.Equal(1 + 4 + 4 + 4, lines[1].Split(',').Length);
+                Assert.Equal(3, lines.Length);
+                Assert.Equal(1 + 4 + 4 + 4, lines[2].Split(',').Length);
             }
         }
 
