@@ -177,8 +177,8 @@ namespace FanduinaV3CS
                 ficRev.Firm = Firm;            //リビジョンによる機能制御
                 try
                 {
-                    // This runs while FicNum is still 0, so it restores board 0's saved
-                    // simulation. Missing settings are ignored here.
+                    // This runs while FicNum is still 0; VrtPortOpen restores the window's own
+                    // board. Missing settings are ignored here.
                     RestoreParam();
                 }
                 catch
@@ -1907,6 +1907,8 @@ namespace FanduinaV3CS
             // it.
             timerVRT.Enabled = true;
             timerVRT.Start();
+            this.vrtPort.FicNum = FicNum;
+            this.vrtPort.RestoreParam();
             this.vrtPort.IsOpen = true;
 
             for (int i = 0; i < FicThmMax; i++)

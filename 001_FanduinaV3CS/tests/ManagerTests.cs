@@ -52,6 +52,37 @@ namespace FanduinaV3CS.Tests
         }
 
         [Fact]
+        public void TwoSimulatedBoardsKeepTheirOwnValuesOverASettingsRoundTrip()
+        {
+            using (FanduinoInterface fic0 = Harness.ConnectVrt(0))
+            using (FanduinoInterface fic1 = Harness.ConnectVrt(1))
+            {
+                Harness.Field<TextBox>(fic1, "commandSend").Text = "SetPrm,FanNam,Pump,Fan2,Fan3,Fan4";
+                Harness.Call(fic1, "buttonSend_Click", fic1, EventArgs.Empty);
+                FicThmInfo sensor = Harness.Field<FicThmInfo[]>(fic1, "ThmInfo")[0];
+                Harness.Call(sensor, "thmValue_Click", sensor, EventArgs.Empty);
+                Harness.Field<NumericUpDown>(sensor, "thmSet").Value = 70;
+                Harness.Call(sensor, "thmValue_Click", sensor, EventArgs.Empty);
+            }
+            Harness.SaveSettings();
+            FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
+            FanduinaSettings.FicProp[1].VrtFancon = new VrtFanconStruct();
+            Harness.Call(new MainForm(), "SettingsLoad");
+            using (FanduinoInterface fic0 = Harness.ConnectVrt(0))
+            using (FanduinoInterface fic1 = Harness.ConnectVrt(1))
+            {
+                Harness.Poll(fic0, 700);
+                Harness.Poll(fic1, 700);
+                FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
+                FanduinaSettings.FicProp[1].VrtFancon = new VrtFanconStruct();
+                Assert.Equal("Pump", fic1.FanParam[0].FanName.Trim());
+                Assert.Equal(70, fic1.ThmData[0].ThmValue);
+                Assert.Equal("Fan1", fic0.FanParam[0].FanName.Trim());
+                Assert.Equal(35, fic0.ThmData[0].ThmValue);
+            }
+        }
+
+        [Fact]
         public void SidePanelShowsTheConnectedBoard()
         {
             Harness.SaveSettings();
