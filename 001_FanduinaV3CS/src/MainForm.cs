@@ -121,6 +121,8 @@ namespace FanduinaV3CS
         private void SidePanelCreate()
         {
             SidePanel = new SidePanel();
+            // Set before the window exists: changing it later makes Mono recreate the window.
+            SidePanel.ShowInTaskbar = FanduinaSettings.SidePanelShowInTaskBar;
             //一旦のサイドパネルの作成
             SidePanel.Show();
             // Show is needed first so the form's handle exists. Then it is hidden when it should
@@ -129,7 +131,6 @@ namespace FanduinaV3CS
             {
                 SidePanel.Hide();
             }
-            SidePanel.ShowInTaskbar = FanduinaSettings.SidePanelShowInTaskBar;
         }
 
         //FicのCreate処理
@@ -220,6 +221,9 @@ namespace FanduinaV3CS
         {
             //ファンドライブの終了処理
             SettingsSave();
+            // Mono's NotifyIcon does not join the form's components: left to its finalizer, it
+            // waits for the tray at shutdown and the process never ends.
+            notifyIconFanduina.Dispose();
             // Settings are saved before Dispose so nothing is lost when the forms go away.
             Dispose();
             Application.Exit();
@@ -420,7 +424,13 @@ namespace FanduinaV3CS
                 contextMenuNotiFyIcon.AutoClose = true;
                 // The taskbar setting is applied to the side panel only when the pointer leaves
                 // the submenu, not on each click.
+                // Mono recreates a shown form's window here and would leave the old windows of
+                // nested controls behind, so the panel's controls are detached meanwhile.
+                Control[] parts = new Control[SidePanel.Controls.Count];
+                SidePanel.Controls.CopyTo(parts, 0);
+                SidePanel.Controls.Clear();
                 SidePanel.ShowInTaskbar = FanduinaSettings.SidePanelShowInTaskBar;
+                SidePanel.Controls.AddRange(parts);
             }
             catch
             {

@@ -77,9 +77,6 @@ namespace FanduinaV3CS
 		//*** 初期化時 ***//
 		private void SidePanel_Load(object sender, System.EventArgs e)
 		{
-			// パネルの編集表示
-			this.ShowInTaskbar = false;
-
 			Image image;
 
 			// 背景フレームの読み込み設定
@@ -130,6 +127,8 @@ namespace FanduinaV3CS
 			
 			// ScdConfig の適用
 			ScdConfigTimerApply();
+			// Mono raises Load again when the window is recreated (ShowInTaskbar): run this once.
+			Load -= SidePanel_Load;
 		}
 
 

@@ -173,7 +173,7 @@ namespace FanduinaV3CS.Tests
         }
 
         [Fact]
-        public void TrayIconShowsTheChosenSensor()
+        public void TrayIconShowsTheChosenSensorsFigures()
         {
             Harness.SaveSettings();
             using (MainForm main = new MainForm())
@@ -182,9 +182,54 @@ namespace FanduinaV3CS.Tests
                 FanduinaSettings.ThmDispProp[1].ThmIconOverlay = true;
                 Harness.Call(main, "timerIcon_Tick", null, EventArgs.Empty);
                 FanduinaSettings.ThmDispProp[1].ThmIconOverlay = false;
-                Assert.Equal(MainForm.Fic[0].ImpThmParam[1].ThmName, Harness.Field<NotifyIcon>(main, "notifyIconFanduina").Text);
+                NotifyIcon tray = Harness.Field<NotifyIcon>(main, "notifyIconFanduina");
+                Assert.Equal(MainForm.Fic[0].ImpThmParam[1].ThmName, tray.Text);
+                Assert.True(TextPixels(tray.Icon) > 500);
                 MainForm.SidePanel.Dispose();
             }
+        }
+
+        [Fact]
+        public void SidePanelInTheTaskbarKeepsItsWindowAndTakesTheOverlay()
+        {
+            FanduinaSettings.SidePanelShowInTaskBar = true;
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                SidePanel panel = MainForm.SidePanel;
+                ToolStripMenuItem controllers = Harness.Field<ToolStripMenuItem>(panel, "controllerSettings");
+                FanduinaSettings.ThmDispProp[1].ThmIconOverlay = true;
+                Harness.Call(main, "timerIcon_Tick", null, EventArgs.Empty);
+                FanduinaSettings.ThmDispProp[1].ThmIconOverlay = false;
+                Assert.True(panel.ShowInTaskbar);
+                Assert.Equal(FanduinaSettings.FicMax, controllers.DropDownItems.Count);
+                Assert.Equal(MainForm.Fic[0].ImpThmParam[1].ThmName, panel.Text);
+                Assert.True(TextPixels(panel.Icon) > 500);
+
+                // Turned off in the tray menu: applied when the pointer leaves the submenu.
+                System.Drawing.Point location = panel.Location;
+                FanduinaSettings.SidePanelShowInTaskBar = false;
+                Harness.Call(main, "showIconInTaskbar_DropDown_MouseLeave", null, EventArgs.Empty);
+                Assert.False(panel.ShowInTaskbar);
+                Assert.False(panel.IsDisposed);
+                Assert.Equal(FanduinaSettings.FicMax, controllers.DropDownItems.Count);
+                Assert.Equal(location, panel.Location);
+                panel.Dispose();
+            }
+        }
+
+        // Pixels in the overlay's text colour (white) on the icon as it is shown.
+        internal static int TextPixels(System.Drawing.Icon icon)
+        {
+            int count = 0;
+            using (System.Drawing.Bitmap bitmap = icon.ToBitmap())
+            {
+                for (int x = 0; x < bitmap.Width; x++)
+                    for (int y = 0; y < bitmap.Height; y++)
+                        if (bitmap.GetPixel(x, y).ToArgb() == System.Drawing.Color.White.ToArgb()) count++;
+            }
+            return count;
         }
 
         [Fact]
