@@ -886,12 +886,16 @@ Public Class Form1
                         RecLen = Mid(RecLine, 4, 4)
                         '末端アドレスが１つも設定されていないと、先頭アドレスを指定。
                         If AdrEnd = 0 Then
-                            ' Only the first data record's address is used. Later records are
-                            ' appended right after the earlier ones, so a gap in the file is
-                            ' closed up rather than kept.
+                            ' The first data record's address is the start. A gap before a later
+                            ' record is filled with &HFF, the value of erased memory.
                             AdrBgn = Convert.ToInt32(RecLen, 16)
                             AdrEnd = AdrBgn
                         End If
+                        Do While AdrEnd < Convert.ToInt32(RecLen, 16)
+                            Buff(BuffPos) = &HFF
+                            BuffPos = BuffPos + 1
+                            AdrEnd = AdrEnd + 1
+                        Loop
 
                         'レコードデータを読み込む
                         'バイト表示に変換 Stringにするのが冗長だが

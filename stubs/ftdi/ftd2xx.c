@@ -4,7 +4,8 @@
  * being ATmega88, ATmega88P, ATmega168, ATmega168P, ATmega328P or ATtiny85, or "none" for an
  * adapter with no chip that answers; with no adapter at all, listing
  * fails with FT_DEVICE_NOT_FOUND, as with no adapter plugged in. The chip's fuses, lock, flash and
- * EEPROM are kept in <serial number>.chip in the same folder, so a later run reads them back.
+ * EEPROM are kept in <serial number>.chip in the same folder, written as soon as a write to the
+ * chip completes, so a later run reads them back.
  * Synchronous bit-bang: each written byte sets the output pins; the byte read back for it is the
  * pin state sampled just before, with MISO (D3) driven by the chip. The chip decodes low-voltage
  * serial programming from RST (D7) low, SCK (D5) rising edges and MOSI (D6). */
@@ -36,7 +37,7 @@ static unsigned char pins = 0xFF, mask;
 static unsigned char rx[65536];
 static int rx_len;
 /* serial programming state */
-static int enabled, bitcount, bytepos;
+static int enabled, bitcount, bytepos, page_words, dirty;
 static unsigned char in_byte, cmd[4], out[4];
 static int load_addr[256], load_hi[256], load_val[256], loads;
 
@@ -92,6 +93,18 @@ static void new_chip(const char *part)
     chip.hfuse = 0xD9;
 }
 
+static void save_chip(void)
+{
+    char path[64];
+    chip_path(path);
+    FILE *f = fopen(path, "wb");
+    if (f) {
+        fwrite(&chip, sizeof chip, 1, f);
+        fclose(f);
+    }
+    dirty = 0;
+}
+
 static int open_serial(const char *serial)
 {
     char serials[8][16], parts[8][16], path[64];
@@ -100,6 +113,9 @@ static int open_serial(const char *serial)
         if (strcmp(serials[i], serial) == 0) {
             strcpy(serial_open, serial);
             strcpy(device_part, parts[i]);
+            /* flash page size in words */
+            page_words = strcmp(parts[i], "ATmega168") == 0 || strcmp(parts[i], "ATmega168P") == 0
+                      || strcmp(parts[i], "ATmega328P") == 0 ? 64 : 32;
             chip_path(path);
             FILE *f = fopen(path, "rb");
             if (!f || fread(&chip, sizeof chip, 1, f) != 1)
@@ -132,15 +148,9 @@ int FT_Open(int index, int *handle)
 
 int FT_Close(int handle)
 {
-    char path[64];
     if (!is_open)
         return FT_INVALID_HANDLE;
-    chip_path(path);
-    FILE *f = fopen(path, "wb");
-    if (f) {
-        fwrite(&chip, sizeof chip, 1, f);
-        fclose(f);
-    }
+    save_chip();
     is_open = 0;
     return FT_OK;
 }
@@ -193,6 +203,8 @@ static void execute(void)
     }
     if (!enabled)
         return;
+    if (cmd[0] == 0xAC || cmd[0] == 0x4C || cmd[0] == 0xC2 || cmd[0] == 0xC0)
+        dirty = 1;
     if (cmd[0] == 0xAC) {
         switch (cmd[1]) {
         case 0x80: memset(chip.flash, 0xFF, sizeof chip.flash); memset(chip.eeprom, 0xFF, sizeof chip.eeprom); break;
@@ -209,8 +221,8 @@ static void execute(void)
         for (int i = 0; i < loads; i++) {
             if (load_hi[i] == 2) /* EEPROM pages are 4 bytes: the load gives the byte in the page */
                 chip.eeprom[((addr & ~3) | (load_addr[i] & 3)) & 0x3FF] = load_val[i];
-            else
-                chip.flash[(load_addr[i] * 2 + load_hi[i]) & 0x7FFF] = load_val[i];
+            else /* flash loads give the word in the page */
+                chip.flash[(((addr & ~(page_words - 1)) | (load_addr[i] & (page_words - 1))) * 2 + load_hi[i]) & 0x7FFF] = load_val[i];
         }
         loads = 0;
     } else if (cmd[0] == 0xC0) {
@@ -231,6 +243,8 @@ static unsigned char hv_sdi, hv_sii, hv_out, hv_next;
 static void hv_process(void)
 {
     int addr = hv_addr_hi << 8 | hv_addr_lo;
+    if (hv_sii == 0x6D || hv_sii == 0x64 || hv_sii == 0x74 || hv_sii == 0x66)
+        dirty = 1;
     switch (hv_sii) {
     case 0x4C: hv_cmd = hv_sdi; break;
     case 0x0C: hv_addr_lo = hv_sdi; break;
@@ -350,6 +364,8 @@ int FT_Write(int handle, unsigned char *buffer, int size, int *written)
                                              : (unsigned char)((pins & ~PIN_MISO) | miso());
         apply(buffer[i]);
     }
+    if (dirty)
+        save_chip();
     *written = size;
     return FT_OK;
 }
