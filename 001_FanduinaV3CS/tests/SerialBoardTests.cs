@@ -11,9 +11,9 @@ namespace FanduinaV3CS.Tests
     {
         private static readonly string Board = Path.GetFullPath("../../../../../stubs/serialboard/serialboard.py");
 
-        private static Process StartBoard(string temperature)
+        private static Process StartBoard(string temperature, string firm = "F1.00")
         {
-            Process board = Process.Start(new ProcessStartInfo("python3", Board + " COM9 F1.00 " + temperature) { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
+            Process board = Process.Start(new ProcessStartInfo("python3", Board + " COM9 " + firm + " " + temperature) { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
             board.StandardOutput.ReadLine();
             return board;
         }
@@ -48,6 +48,83 @@ namespace FanduinaV3CS.Tests
                 fic.PortClose();
             }
             board.Kill();
+        }
+
+        private static FanduinoInterface ConnectCom9()
+        {
+            FanduinoInterface fic = new FanduinoInterface();
+            fic.Show();
+            fic.PortName = "COM9";
+            fic.PortConnect();
+            return fic;
+        }
+
+        [Fact]
+        public void F200BoardTakesPulsesAndThpFromTheConfigDialogAndShowsThemAgain()
+        {
+            Process board = StartBoard("45", "F2.00");
+            try
+            {
+                using (FanduinoInterface fic = ConnectCom9())
+                {
+                    Wait(() => fic.FanData[5].FanDuty > 0 && fic.ThpData[0].ThpValue[0] > 0, 10);
+                    Assert.Equal(6, fic.FanCount);
+                    Assert.Equal(6, fic.ThmCount);
+                    Assert.Equal(fic.FanData[2].FanDuty, fic.FanData[4].FanDuty);
+                    Harness.Call(fic, "buttonConfig_Click", null, EventArgs.Empty);
+                    FicConfigDialog dialog = fic.FicDialog;
+                    Harness.Field<NumericUpDown>(ConfigDialogTests.Rows<FicConfigDialogFanParam>(dialog, "fanParam")[4], "boxFanPls").Value = 4;
+                    // Thp1 dragged from the list onto sensor 1's Thp box.
+                    FicConfigDialogThmThp thp = ConfigDialogTests.Rows<FicConfigDialogThmThp>(dialog, "thmThp")[0];
+                    DataObject dragged = new DataObject(typeof(int).FullName, 1);
+                    Harness.Call(thp, "FicConfigDialogThmThp_DragDrop", thp, new DragEventArgs(dragged, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move));
+                    Harness.Call(dialog, "buttonOK_Click", null, EventArgs.Empty);
+                    Wait(() => fic.FanParam[4].FanPls == 4 && fic.ThmData[0].ThmValue == 24, 10);
+                    Assert.Equal(1, fic.ThmParam[0].ThmThp);
+                    Assert.Equal(24, fic.ThmData[0].ThmValue);
+
+                    Harness.Call(fic, "buttonConfig_Click", null, EventArgs.Empty);
+                    dialog = fic.FicDialog;
+                    Assert.Equal(4, Harness.Field<NumericUpDown>(ConfigDialogTests.Rows<FicConfigDialogFanParam>(dialog, "fanParam")[4], "boxFanPls").Value);
+                    Assert.Equal(1, ConfigDialogTests.Rows<FicConfigDialogThmThp>(dialog, "thmThp")[0].Index);
+                    dialog.Close();
+                    fic.PortClose();
+                }
+            }
+            finally
+            {
+                board.Kill();
+            }
+        }
+
+        [Fact]
+        public void AStalledFanRaisesTheFanStopAlarm()
+        {
+            Process board = StartBoard("45");
+            try
+            {
+                using (FanduinoInterface fic = ConnectCom9())
+                {
+                    FanduinaSettings.FicProp[0].AlarmFanEnable[1] = true;
+                    AlarmFanEventArgs alarm = null;
+                    fic.AlarmFanEvent += (s, e) => alarm = e;
+                    Wait(() => fic.FanData[1].FanTach > 0, 10);
+                    Harness.Call(fic, "timerAlarm_Tick", null, EventArgs.Empty);
+                    Assert.Null(alarm);
+                    board.StandardInput.WriteLine("stall 2");
+                    board.StandardInput.Flush();
+                    Wait(() => fic.FanData[1].FanTach == 0, 10);
+                    Harness.Call(fic, "timerAlarm_Tick", null, EventArgs.Empty);
+                    FanduinaSettings.FicProp[0] = new FicPropStruct();
+                    Assert.Equal(1, alarm.FanNum);
+                    Assert.True(alarm.FanDuty > 0);
+                    fic.PortClose();
+                }
+            }
+            finally
+            {
+                board.Kill();
+            }
         }
 
         [Fact]

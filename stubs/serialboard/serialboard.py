@@ -5,27 +5,51 @@ Offers a pseudo-terminal linked as COM9 (or the name given) in the current folde
 program opens as its COM port, and speaks the board's line protocol: a Firm line, parameter
 (Prm) lines, Thm lines and Fan lines every cycle, and TestOn/TestOff answers. It takes SetPrm,
 ExtThm, TestOn, Test and TestOff lines and answers from its changed state. Fan duty follows the
-temperatures and parameters as the firmware computes it; tach follows the duty.
+temperatures and parameters as the firmware computes it; tach follows the duty and the pulses
+per turn.
 
-The tester sets temperatures on standard input: "<sensor number> <degrees>", e.g. "1 55".
+Started as F2.00 or later it has six fans on four PWM outputs (fans 5 and 6 run on outputs 3 and
+4), four internal and two external sensors, pulses per turn (FanPls), the Tfnc of sensors 5 and
+6, and Thp readings (Thp1, Thp2 and a row of Thp3) that replace a sensor's temperature where its
+ThmThp names one (1 = Thp1, 2 = Thp2, 3 + k = Thp3-k).
+
+The tester types on standard input: "<sensor number> <degrees>", e.g. "1 55", to set a
+temperature; "stall <fan number>" to stop a fan (its tach reads 0, its duty stays) and
+"free <fan number>" to let it run again.
 Usage: serialboard.py [link name] [firmware name] [first temperatures...]
 """
 import os, select, sys, time, tty
 
 link = sys.argv[1] if len(sys.argv) > 1 else "COM9"
 firm = sys.argv[2] if len(sys.argv) > 2 else "F1.00"
-temps = [float(t) for t in sys.argv[3:]] + [30.0] * 4
-temps = temps[:4]
-FANS = 4
-prm = {"Tmin": [30] * FANS, "Tmax": [50] * FANS, "Tstop": [25] * FANS, "Dmin": [30] * FANS,
-       "Dmax": [100] * FANS, "Dman": [50] * FANS, "FanThm": [1] * FANS, "FanMan": [0] * FANS}
-names = {"FanNam": ["Fan%d" % (i + 1) for i in range(FANS)], "ThmNam": ["Thm%d" % (i + 1) for i in range(4)]}
+full = float(firm.strip().lstrip("Ff") or 0) >= 2.0
+FANS, PWMS, THMS = (6, 4, 6) if full else (4, 4, 4)
+temps = [float(t) for t in sys.argv[3:]] + [30.0] * THMS
+temps = temps[:THMS]
+prm = {"Tmin": [30] * PWMS, "Tmax": [50] * PWMS, "Tstop": [25] * PWMS, "Dmin": [30] * PWMS,
+       "Dmax": [100] * PWMS, "Dman": [50] * PWMS, "FanThm": [1] * PWMS, "FanMan": [0] * PWMS}
+names = {"FanNam": ["Fan%d" % (i + 1) for i in range(FANS)], "ThmNam": ["Thm%d" % (i + 1) for i in range(THMS)]}
+pls, thmthp = [2] * FANS, [0] * THMS
+tfnc = {5: [0] * 8, 6: [0] * 8}
+thp, thp3 = [24.0, 26.0], [20.0 + k / 2 for k in range(8)]
 duty = [0.0] * FANS
+stalled = set()
 test = {"fan": 0, "duty": 0}
+
+def reading(i):
+    n = thmthp[i]
+    if full and n in (1, 2):
+        return thp[n - 1]
+    if full and 3 <= n < 3 + len(thp3):
+        return thp3[n - 3]
+    return temps[i]
 
 def compute():
     for i in range(FANS):
-        t = max(temps) if prm["FanThm"][i] == 0 else temps[prm["FanThm"][i] - 1]
+        if i >= PWMS:  # fans past the PWM outputs run on outputs 3 and 4
+            duty[i] = duty[i - (FANS - PWMS)]
+            continue
+        t = max(reading(n) for n in range(THMS)) if prm["FanThm"][i] == 0 else reading(prm["FanThm"][i] - 1)
         if prm["FanMan"][i] == 1:
             duty[i] = prm["Dman"][i]
         elif t <= prm["Tstop"][i]:
@@ -39,25 +63,37 @@ def compute():
 
 def tach(i):
     d = test["duty"] if test["fan"] == i + 1 else duty[i]
-    return int(3000 * d / 100)
+    return 0 if i + 1 in stalled else int(3000 * d / 100 * 2 / pls[i])
 
 def cycle():
     compute()
     lines = ["Prm,Firm," + firm]
     lines += ["Prm,%s,%s" % (k, ",".join(str(v) for v in vals)) for k, vals in prm.items()]
+    if full:
+        lines += ["Prm,FanPls," + ",".join(str(v) for v in pls), "Prm,ThmThp," + ",".join(str(v) for v in thmthp)]
+        lines += ["Prm,Tfnc,%d,%s" % (bank, ",".join(str(v) for v in vals)) for bank, vals in tfnc.items()]
     lines += ["Prm,%s,%s" % (k, ",".join(vals)) for k, vals in names.items()]
-    lines += ["Thm,%d,%s,%.1f" % (i + 1, names["ThmNam"][i], temps[i]) for i in range(4)]
+    lines += ["Thm,%d,%s,%.1f" % (i + 1, names["ThmNam"][i], reading(i)) for i in range(THMS)]
     lines += ["Fan,%d,%s,%d,%.1f" % (i + 1, names["FanNam"][i], tach(i), duty[i]) for i in range(FANS)]
+    if full:
+        lines += ["Thp,Single,%d,%.1f" % (n + 1, v) for n, v in enumerate(thp)]
+        lines += ["Thp,Array,0,0,%d,%s" % (len(thp3), ",".join("%.1f" % v for v in thp3)), "Thp,End"]
     return lines
 
 def take(line):
     f = [x.strip() for x in line.split(",")]
     if f[0] == "SetPrm" and f[1] in prm:
-        prm[f[1]] = [int(v) for v in f[2:2 + FANS]]
+        prm[f[1]] = [int(v) for v in f[2:2 + PWMS]]
+    elif f[0] == "SetPrm" and f[1] == "FanPls" and full:
+        pls[:] = [int(v) for v in f[2:2 + FANS]]
+    elif f[0] == "SetPrm" and f[1] == "ThmThp" and full:
+        thmthp[:] = [int(v) for v in f[2:2 + THMS]]
+    elif f[0] == "SetPrm" and f[1] == "Tfnc" and full:
+        tfnc[int(f[2])] = [int(v) for v in f[3:11]]
     elif f[0] == "SetPrm" and f[1] in names:
         names[f[1]] = f[2:2 + len(names[f[1]])]
     elif f[0] == "ExtThm":
-        for i, v in enumerate(f[1:5]):
+        for i, v in enumerate(f[1:1 + THMS]):
             if int(v) != 0:
                 temps[i] = float(v)
     elif f[0] == "TestOn":
@@ -85,7 +121,11 @@ try:
         out = []
         if sys.stdin in ready:
             words = sys.stdin.readline().split()
-            if len(words) == 2:
+            if len(words) == 2 and words[0] == "stall":
+                stalled.add(int(words[1]))
+            elif len(words) == 2 and words[0] == "free":
+                stalled.discard(int(words[1]))
+            elif len(words) == 2:
                 temps[int(words[0]) - 1] = float(words[1])
         if master in ready:
             try:
