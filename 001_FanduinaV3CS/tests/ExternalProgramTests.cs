@@ -22,7 +22,8 @@ namespace FanduinaV3CS.Tests
                 System.Threading.Thread.Sleep(100);
                 ExThermoClass.ExThermoEnumRequest(true, ref args);
             }
-            Process.Start("pkill", "-f stubs/" + tool).WaitForExit();
+            // Only this checkout's tool: its whole command line, with the full path.
+            Process.Start("pkill", "-f -x \"python3 " + Stubs + "/" + tool + "\"").WaitForExit();
             File.Delete(Stubs + "/" + tool + ".input");
             return args;
         }

@@ -28,28 +28,6 @@ namespace FanduinaV3CS.Tests
             }
         }
 
-        [Fact]
-        public void BoardLinesArriveAndASentLineChangesThem()
-        {
-            Process board = StartBoard("45");
-            using (FanduinoInterface fic = new FanduinoInterface())
-            {
-                fic.Show();
-                fic.PortName = "COM9";
-                fic.PortConnect();
-                Wait(() => fic.FanData[0].FanDuty > 0, 10);
-                Assert.Equal("F1.00", fic.Firm);
-                Assert.Equal(45, fic.ThmData[0].ThmValue);
-                Assert.Equal(82.5, fic.FanData[0].FanDuty);
-                Harness.Field<TextBox>(fic, "commandSend").Text = "SetPrm,Dmax,60,60,60,60";
-                Harness.Call(fic, "buttonSend_Click", null, EventArgs.Empty);
-                Wait(() => fic.FanData[0].FanDuty == 52.5, 10);
-                Assert.Equal(52.5, fic.FanData[0].FanDuty);
-                fic.PortClose();
-            }
-            board.Kill();
-        }
-
         private static FanduinoInterface ConnectCom9()
         {
             FanduinoInterface fic = new FanduinoInterface();
@@ -57,6 +35,31 @@ namespace FanduinaV3CS.Tests
             fic.PortName = "COM9";
             fic.PortConnect();
             return fic;
+        }
+
+        [Fact]
+        public void BoardLinesArriveAndASentLineChangesThem()
+        {
+            Process board = StartBoard("45");
+            try
+            {
+                using (FanduinoInterface fic = ConnectCom9())
+                {
+                    Wait(() => fic.FanData[0].FanDuty > 0, 10);
+                    Assert.Equal("F1.00", fic.Firm);
+                    Assert.Equal(45, fic.ThmData[0].ThmValue);
+                    Assert.Equal(82.5, fic.FanData[0].FanDuty);
+                    Harness.Field<TextBox>(fic, "commandSend").Text = "SetPrm,Dmax,60,60,60,60";
+                    Harness.Call(fic, "buttonSend_Click", null, EventArgs.Empty);
+                    Wait(() => fic.FanData[0].FanDuty == 52.5, 10);
+                    Assert.Equal(52.5, fic.FanData[0].FanDuty);
+                    fic.PortClose();
+                }
+            }
+            finally
+            {
+                board.Kill();
+            }
         }
 
         [Fact]
@@ -131,23 +134,29 @@ namespace FanduinaV3CS.Tests
         public void PortCheckReconnectsToARestartedBoardAndAMissingPortLeavesTheWindowUsable()
         {
             Process board = StartBoard("40");
-            using (FanduinoInterface fic = new FanduinoInterface())
+            try
             {
-                fic.Show();
-                fic.PortName = "COM7";
-                fic.PortConnect();
-                Assert.True(fic.Visible);
-                fic.PortName = "COM9";
-                fic.PortConnect();
-                Wait(() => fic.ThmData[0].ThmValue == 40, 10);
-                board.Kill();
-                board.WaitForExit();
-                board = StartBoard("50");
-                Wait(() => fic.ThmData[0].ThmValue == 50, 30);
-                Assert.Equal(50, fic.ThmData[0].ThmValue);
-                fic.PortClose();
+                using (FanduinoInterface fic = new FanduinoInterface())
+                {
+                    fic.Show();
+                    fic.PortName = "COM7";
+                    fic.PortConnect();
+                    Assert.True(fic.Visible);
+                    fic.PortName = "COM9";
+                    fic.PortConnect();
+                    Wait(() => fic.ThmData[0].ThmValue == 40, 10);
+                    board.Kill();
+                    board.WaitForExit();
+                    board = StartBoard("50");
+                    Wait(() => fic.ThmData[0].ThmValue == 50, 30);
+                    Assert.Equal(50, fic.ThmData[0].ThmValue);
+                    fic.PortClose();
+                }
             }
-            board.Kill();
+            finally
+            {
+                board.Kill();
+            }
         }
     }
 }

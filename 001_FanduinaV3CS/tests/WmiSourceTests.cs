@@ -28,21 +28,27 @@ namespace FanduinaV3CS.Tests
                 "Name=\"Intel UHD 630\"\nAdapterCompatibility=\"Intel Corporation\"\nVideoProcessor=\"Intel UHD\"",
                 "Name=\"NVIDIA GeForce GTX 1060\"\nAdapterCompatibility=\"NVIDIA\"\nVideoProcessor=\"GeForce GTX 1060\"\nTemperature=61",
                 "Name=\"AMD Radeon RX 580\"\nAdapterCompatibility=\"Advanced Micro Devices, Inc.\"\nVideoProcessor=\"AMD Radeon\"\nTemperature=55");
-            using (FanduinoInterface fic = Harness.ConnectVrt(0))
+            try
             {
-                FicConfigDialogExThermo source = ConfigDialogTests.Rows<FicConfigDialogExThermo>(ConfigDialogTests.OpenDialog(fic), "exThermo")[3];
-                source.ExThermoType = 2;
-                ComboBox list = Harness.Field<ComboBox>(source, "exThermoName");
-                Harness.Call(source, "exTempName_Click", null, EventArgs.Empty);
-                string[] items = list.Items.Cast<string>().ToArray();
-                list.SelectedIndex = 2;
-                Harness.Call(source, "exThermoName_SelectionChangeCommitted", null, EventArgs.Empty);
-                Harness.Call(fic.FicDialog, "buttonOK_Click", null, EventArgs.Empty);
-                Harness.Poll(fic, 700);
-                FanduinaSettings.FicProp[0] = new FicPropStruct();
+                using (FanduinoInterface fic = Harness.ConnectVrt(0))
+                {
+                    FicConfigDialogExThermo source = ConfigDialogTests.Rows<FicConfigDialogExThermo>(ConfigDialogTests.OpenDialog(fic), "exThermo")[3];
+                    source.ExThermoType = 2;
+                    ComboBox list = Harness.Field<ComboBox>(source, "exThermoName");
+                    Harness.Call(source, "exTempName_Click", null, EventArgs.Empty);
+                    string[] items = list.Items.Cast<string>().ToArray();
+                    list.SelectedIndex = 2;
+                    Harness.Call(source, "exThermoName_SelectionChangeCommitted", null, EventArgs.Empty);
+                    Harness.Call(fic.FicDialog, "buttonOK_Click", null, EventArgs.Empty);
+                    Harness.Poll(fic, 700);
+                    FanduinaSettings.FicProp[0] = new FicPropStruct();
+                    Assert.Equal(new[] { "Intel UHD 630 :0.0°C", "NVIDIA GeForce GTX 1060 :61.0°C", "AMD Radeon RX 580 :55.0°C" }, items);
+                    Assert.Equal(55, fic.ThmData[3].ThmValue);
+                }
+            }
+            finally
+            {
                 Directory.Delete(Path.Combine(Wmi, "root/cimv2"), true);
-                Assert.Equal(new[] { "Intel UHD 630 :0.0°C", "NVIDIA GeForce GTX 1060 :61.0°C", "AMD Radeon RX 580 :55.0°C" }, items);
-                Assert.Equal(55, fic.ThmData[3].ThmValue);
             }
         }
 
@@ -53,8 +59,14 @@ namespace FanduinaV3CS.Tests
                 "InstanceName=\"SCSI\\Disk&Ven_&Prod_ST500DM002\\4&2f1a&0&000000_0\"\nVendorSpecific={16,0,1,15,0,100,100,0,0,0,0,0,0,0,194,34,0,62,50,38,0,0,0,0,0,0}",
                 "InstanceName=\"SCSI\\Disk&Ven_&Prod_NOTEMP01\\4&2f1a&0&000100_0\"\nVendorSpecific={16,0,1,15,0,100,100,0,0,0,0,0,0,0}");
             ExThermoEnumArgs args = new ExThermoEnumArgs(3);
-            ExThermoClass.ExThermoEnumRequest(true, ref args);
-            Directory.Delete(Path.Combine(Wmi, "root/wmi"), true);
+            try
+            {
+                ExThermoClass.ExThermoEnumRequest(true, ref args);
+            }
+            finally
+            {
+                Directory.Delete(Path.Combine(Wmi, "root/wmi"), true);
+            }
             Assert.Equal(new[] { "ST500DM002" }, args.ExThermoName.Cast<string>());
             Assert.Equal(new[] { 38.0 }, args.ExThermoValue.Cast<double>());
         }
