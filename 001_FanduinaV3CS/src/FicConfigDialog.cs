@@ -1,6 +1,5 @@
 using System;
 using System.Drawing;
-using System.Linq;
 using System.Windows.Forms;
 using FanduinaV3CS.Properties;
 
@@ -203,7 +202,7 @@ namespace FanduinaV3CS
             SendEventArgs args = new SendEventArgs();
             args.LineNum = lines.Length;
             lines.CopyTo(args.SendData, 0);
-            SendEvent?.Invoke(this, args);
+            SendEvent(this, args);
         }
 
         //パラメータの送信と設定の保存
@@ -250,42 +249,75 @@ namespace FanduinaV3CS
         //SetPrm,<名前>,<ファンごと／センサーごとの値>...
         private string[] ParameterLines()
         {
-            FanParamStruct[] fans = fanParam.Select(f => f.FanParams).ToArray();
-            var lines = new System.Collections.Generic.List<string>
+            string fanNam = "SetPrm,FanNam";
+            string tmin = "SetPrm,Tmin";
+            string tmax = "SetPrm,Tmax";
+            string tstop = "SetPrm,Tstop";
+            string dmin = "SetPrm,Dmin";
+            string dmax = "SetPrm,Dmax";
+            string dman = "SetPrm,Dman";
+            string fanThm = "SetPrm,FanThm";
+            string fanMan = "SetPrm,FanMan";
+            string fanPls = "SetPrm,FanPls";
+            for (int i = 0; i < fanParam.Length; i++)
             {
-                "SetPrm,FanNam," + string.Join(",", fans.Select(f => f.FanName.Trim())),
-                "SetPrm,Tmin," + string.Join(",", fans.Select(f => f.Tmin)),
-                "SetPrm,Tmax," + string.Join(",", fans.Select(f => f.Tmax)),
-                "SetPrm,Tstop," + string.Join(",", fans.Select(f => f.Tstop)),
-                "SetPrm,Dmin," + string.Join(",", fans.Select(f => f.Dmin)),
-                "SetPrm,Dmax," + string.Join(",", fans.Select(f => f.Dmax)),
-                "SetPrm,Dman," + string.Join(",", fans.Select(f => f.Dman)),
-                "SetPrm,FanThm," + string.Join(",", fans.Select(f => f.FanThm)),
-                "SetPrm,FanMan," + string.Join(",", fans.Select(f => f.FanMan)),
-            };
+                FanParamStruct fan = fanParam[i].FanParams;
+                fanNam += "," + fan.FanName.Trim();
+                tmin += "," + fan.Tmin;
+                tmax += "," + fan.Tmax;
+                tstop += "," + fan.Tstop;
+                dmin += "," + fan.Dmin;
+                dmax += "," + fan.Dmax;
+                dman += "," + fan.Dman;
+                fanThm += "," + fan.FanThm;
+                fanMan += "," + fan.FanMan;
+                fanPls += "," + fan.FanPls;
+            }
+            string thmNam = "SetPrm,ThmNam";
+            string thmThpLine = "SetPrm,ThmThp";
+            for (int i = 0; i < thmName.Length; i++)
+            {
+                thmNam += "," + thmName[i].Text.Trim();
+                thmThpLine += "," + (thmThp[i] == null ? 0 : thmThp[i].Index);
+            }
+
+            string[] lines = new string[64];
+            int count = 0;
+            lines[count++] = fanNam;
+            lines[count++] = tmin;
+            lines[count++] = tmax;
+            lines[count++] = tstop;
+            lines[count++] = dmin;
+            lines[count++] = dmax;
+            lines[count++] = dman;
+            lines[count++] = fanThm;
+            lines[count++] = fanMan;
             if (fic.IsFanPlsAvailable)
             {
-                lines.Add("SetPrm,FanPls," + string.Join(",", fans.Select(f => f.FanPls)));
+                lines[count++] = fanPls;
             }
-            lines.Add("SetPrm,ThmNam," + string.Join(",", thmName.Select(t => t.Text.Trim())));
+            lines[count++] = thmNam;
             if (fic.IsThmThpAvailable)
             {
-                lines.Add("SetPrm,ThmThp," + string.Join(",", thmThp.Select(t => t == null ? 0 : t.Index)));
+                lines[count++] = thmThpLine;
             }
             for (int i = 0; i < thmTfnc.Length; i++)
             {
                 if (thmTfnc[i] != null)
                 {
-                    int[] tfnc = thmTfnc[i].Text.Split(',').Select(s => Convert.ToInt32(s.Trim())).ToArray();
-                    if (tfnc.Length != 8)
-                    {
-                        throw new FormatException();
-                    }
                     // The bank number is the sensor's number counted from 1, as the board reports it.
-                    lines.Add("SetPrm,Tfnc," + (i + 1) + "," + string.Join(",", tfnc));
+                    string tfnc = "SetPrm,Tfnc," + (i + 1);
+                    string[] values = thmTfnc[i].Text.Split(',');
+                    for (int k = 0; k < values.Length; k++)
+                    {
+                        tfnc += "," + Convert.ToInt32(values[k].Trim());
+                    }
+                    lines[count++] = tfnc;
                 }
             }
-            return lines.ToArray();
+            string[] result = new string[count];
+            Array.Copy(lines, result, count);
+            return result;
         }
 
         private void buttonApply_Click(object sender, EventArgs e)

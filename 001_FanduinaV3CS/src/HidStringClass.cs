@@ -85,7 +85,15 @@ namespace FanduinaV3CS
 
         public bool Open()
         {
-            HidDevice device = DeviceList.Local.GetHidDevices(VendorID, ProductID).FirstOrDefault(d => d.DevicePath == DevicePath);
+            HidDevice device = null;
+            foreach (HidDevice candidate in DeviceList.Local.GetHidDevices(VendorID, ProductID))
+            {
+                if (candidate.DevicePath == DevicePath)
+                {
+                    device = candidate;
+                    break;
+                }
+            }
             if (device == null || !device.TryOpen(out stream))
             {
                 return false;

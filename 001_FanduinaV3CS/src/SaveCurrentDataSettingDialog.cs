@@ -42,7 +42,7 @@ namespace FanduinaV3CS
             }
             if (interval < 1)
             {
-                MessageBox.Show(Properties.Resources.ErrInputValue, Properties.Resources.ErrorMessage, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                MessageBox.Show(Properties.Resources.ErrInputInterval, Properties.Resources.ErrorMessage, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return;
             }
             FanduinaSettings.SaveCurrentDataEnable = checkEnable.Checked;

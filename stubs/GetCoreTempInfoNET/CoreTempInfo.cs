@@ -1,6 +1,6 @@
 // Stand-in for CoreTemp's GetCoreTempInfoNET library. CoreTemp publishes its readings in shared
-// memory; here the stand-in CoreTemp program (stubs/CoreTemp) publishes them as the text file
-// CoreTempMappingObject in the temp folder, one item a line:
+// memory; here the stand-in CoreTemp program (stubs/coretemp/CoreTemp) publishes them as the text
+// file CoreTempMappingObject in the temp folder, one item a line:
 // CPU name / CPU count / core count / temperatures (all cores, CPU after CPU) / TjMax per CPU /
 // Fahrenheit 0|1 / distance to TjMax 0|1. GetData reads it; false when CoreTemp is not running.
 using System;

@@ -38,6 +38,11 @@ namespace FanduinaV3CS.Properties
             get { return ResourceManager.GetString("ErrInputNumeric", resourceCulture); }
         }
 
+        internal static string ErrInputInterval
+        {
+            get { return ResourceManager.GetString("ErrInputInterval", resourceCulture); }
+        }
+
         internal static string ErrInputValue
         {
             get { return ResourceManager.GetString("ErrInputValue", resourceCulture); }
