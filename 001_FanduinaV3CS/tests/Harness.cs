@@ -40,6 +40,17 @@ namespace FanduinaV3CS.Tests
             return fic;
         }
 
+        // The manager started with its saved settings, controller 0 connected to VRT0 in its window.
+        public static MainForm StartOnVrt0()
+        {
+            SaveSettings();
+            MainForm main = new MainForm();
+            main.Show();
+            MainForm.Fic[0].PortName = "VRT0";
+            MainForm.Fic[0].PortConnect();
+            return main;
+        }
+
         public static void Poll(FanduinoInterface fic, int ticks)
         {
             for (int i = 0; i < ticks; i++)

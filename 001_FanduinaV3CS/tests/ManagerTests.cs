@@ -85,13 +85,9 @@ namespace FanduinaV3CS.Tests
         [Fact]
         public void SidePanelShowsTheConnectedBoard()
         {
-            Harness.SaveSettings();
-            using (MainForm main = new MainForm())
+            using (MainForm main = Harness.StartOnVrt0())
             {
-                main.Show();
                 FanduinoInterface fic = MainForm.Fic[0];
-                fic.PortName = "VRT0";
-                fic.PortConnect();
                 Harness.Poll(fic, 700);
                 Harness.Call(MainForm.SidePanel, "timerSidePanel_Tick", null, EventArgs.Empty);
                 SidePanelFans fans = Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans");
@@ -123,13 +119,9 @@ namespace FanduinaV3CS.Tests
         [Fact]
         public void StalledFanAndHotSensorRaiseAlarmsWithBalloonAndChime()
         {
-            Harness.SaveSettings();
-            using (MainForm main = new MainForm())
+            using (MainForm main = Harness.StartOnVrt0())
             {
-                main.Show();
                 FanduinoInterface fic = MainForm.Fic[0];
-                fic.PortName = "VRT0";
-                fic.PortConnect();
                 Harness.Poll(fic, 20);
                 fic.FanCount = 1;
                 fic.ThmCount = 1;
