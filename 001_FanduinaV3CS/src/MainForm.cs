@@ -424,13 +424,16 @@ namespace FanduinaV3CS
                 contextMenuNotiFyIcon.AutoClose = true;
                 // The taskbar setting is applied to the side panel only when the pointer leaves
                 // the submenu, not on each click.
-                // Mono recreates a shown form's window here and would leave the old windows of
-                // nested controls behind, so the panel's controls are detached meanwhile.
-                Control[] parts = new Control[SidePanel.Controls.Count];
-                SidePanel.Controls.CopyTo(parts, 0);
-                SidePanel.Controls.Clear();
-                SidePanel.ShowInTaskbar = FanduinaSettings.SidePanelShowInTaskBar;
-                SidePanel.Controls.AddRange(parts);
+                // Mono recreates a shown form's window on a change and would leave the old windows
+                // of nested controls behind, so the panel's controls are detached meanwhile.
+                if (SidePanel.ShowInTaskbar != FanduinaSettings.SidePanelShowInTaskBar)
+                {
+                    Control[] parts = new Control[SidePanel.Controls.Count];
+                    SidePanel.Controls.CopyTo(parts, 0);
+                    SidePanel.Controls.Clear();
+                    SidePanel.ShowInTaskbar = FanduinaSettings.SidePanelShowInTaskBar;
+                    SidePanel.Controls.AddRange(parts);
+                }
             }
             catch
             {
