@@ -609,21 +609,21 @@ Public Class Form1
             Throw New AVR_RW_Exception(My.Resources.ErrReadFlashFile)
         End If
 
-        ' A page holds PageFlashSize × 2 bytes. CInt rounds to the nearest integer (halves to
-        ' even) rather than truncating. Example: 64-word pages and EndAdr 1000 give 1000 / 128 =
-        ' 7.8 → page 8, so pages 0-8 are sent.
-        BgnPageNum = CInt(BgnAdr / (PageFlashSize * 2))
-        EndPageNum = CInt(EndAdr / (PageFlashSize * 2))
+        ' A page holds PageFlashSize × 2 bytes; the first and last pages are those that hold BgnAdr
+        ' and EndAdr. Example: 64-word pages, BgnAdr &H1C0 and EndAdr 1000 give pages 3-7.
+        BgnPageNum = BgnAdr \ (PageFlashSize * 2)
+        EndPageNum = EndAdr \ (PageFlashSize * 2)
         BgnPageAdr = CInt((BgnAdr / 2) - (BgnPageNum * PageFlashSize))
         EndPageAdr = CInt((EndAdr / 2) - (EndPageNum * PageFlashSize))
 
         'AVRメモリーにWords単位で書き込む。Wordsを作る。
         For i = 0 To EndPageNum - BgnPageNum
             For j = 0 To PageFlashSize - 1
-                ' LAdr and HAdr are byte addresses of the low and high byte of word j in page i.
+                ' LAdr and HAdr are byte addresses of the low and high byte of word j in page
+                ' BgnPageNum + i.
                 ' The word is built little-endian: the low byte comes from the even address and
                 ' the high byte from the next one.
-                LAdr = (i * PageFlashSize + j) * 2  '下位アドレス
+                LAdr = ((BgnPageNum + i) * PageFlashSize + j) * 2  '下位アドレス
                 HAdr = LAdr + 1                     '上位アドレス
                 '書き込みデータの設定
                 'Flashデータは最下位ビットが下位アドレスのデータ(Hex&255)
@@ -703,7 +703,7 @@ Public Class Form1
             End If
             'ReadBuffを変換
             For j = 0 To PageFlashSize - 1
-                HAdr = (i * PageFlashSize + j) * 2 + 1      '上位アドレス
+                HAdr = ((BgnPageNum + i) * PageFlashSize + j) * 2 + 1      '上位アドレス
                 ' Only words whose high byte lies within the file are compared. Filler words past
                 ' EndAdr are not checked.
                 If (HAdr <= EndAdr) Then
@@ -744,10 +744,10 @@ Public Class Form1
             Throw New AVR_RW_Exception(My.Resources.ErrReadEEPROMFile)
         End If
 
-        ' EEPROM pages are counted in bytes, not words. Example: EndAdr 9 gives CInt(2.25) = 2, so
-        ' pages 0-2 (12 bytes) are written and bytes 10 and 11 become &HFF.
-        BgnPageNum = CInt(BgnAdr / PageEEPROMSize)
-        EndPageNum = CInt(EndAdr / PageEEPROMSize)
+        ' EEPROM pages are counted in bytes, not words. Example: BgnAdr 0 and EndAdr 9 give 9 \ 4 = 2,
+        ' so pages 0-2 (12 bytes) are written and bytes 10 and 11 become &HFF.
+        BgnPageNum = BgnAdr \ PageEEPROMSize
+        EndPageNum = EndAdr \ PageEEPROMSize
         BgnPageAdr = BgnAdr - (BgnPageNum * PageEEPROMSize)
         EndPageAdr = EndAdr - (EndPageNum * PageEEPROMSize)
 
@@ -755,7 +755,7 @@ Public Class Form1
         'EEPROM
         For i = 0 To EndPageNum - BgnPageNum
             For j = 0 To PageEEPROMSize - 1
-                Adr = i * PageEEPROMSize + j
+                Adr = (BgnPageNum + i) * PageEEPROMSize + j
                 If (Adr >= BgnAdr) And (Adr <= EndAdr) Then
                     WriteData(i, j) = FileData(Adr - BgnAdr)
                 Else

@@ -55,20 +55,21 @@ Public Class Form1Tests
     End Sub
 
     ' Writes fuses, a HEX of several flash pages with records across page ends and a gap, and a
-    ' 4-byte EEP; the chip then holds exactly them.
-    Private Sub WritesFusesFlashAndEeprom(serial As String, part As String, hv As Boolean, fuses As Integer())
-        Dim flash = Enumerable.Repeat(255, &H180).ToArray()
+    ' 4-byte EEP, each from its start address; the chip then holds exactly them.
+    Private Sub WritesFusesFlashAndEeprom(serial As String, part As String, hv As Boolean, fuses As Integer(), Optional flashStart As Integer = 0, Optional eepStart As Integer = 0)
+        Dim record = Function(address As Integer, data As Integer()) ":" & data.Length.ToString("X2") & address.ToString("X4") & "00" & String.Concat(data.Select(Function(b) b.ToString("X2"))) &
+            ((256 - ((data.Length + (address >> 8) + (address And &HFF) + data.Sum()) And &HFF)) And &HFF).ToString("X2")
+        Dim flash = Enumerable.Repeat(255, flashStart + &H180).ToArray()
         Dim lines As New List(Of String)
-        For Each address In Enumerable.Range(0, 13).Concat(Enumerable.Range(16, 6)).Select(Function(n) n * 16)
+        For Each address In Enumerable.Range(0, 13).Concat(Enumerable.Range(16, 6)).Select(Function(n) flashStart + n * 16)
             Dim data = Enumerable.Range(address, 16).Select(Function(a) (a * 7 + 3) And &HFF).ToArray()
             data.CopyTo(flash, address)
-            Dim sum = 16 + (address >> 8) + (address And &HFF) + data.Sum()
-            lines.Add(":10" & address.ToString("X4") & "00" & String.Concat(data.Select(Function(b) b.ToString("X2"))) & ((256 - (sum And &HFF)) And &HFF).ToString("X2"))
+            lines.Add(record(address, data))
         Next
         lines.Add(":00000001FF")
         IO.Directory.CreateDirectory("firm")
         IO.File.WriteAllLines("firm/test.HEX", lines)
-        IO.File.WriteAllLines("firm/test.EEP", {":040000001122334452", ":00000001FF"})
+        IO.File.WriteAllLines("firm/test.EEP", {record(eepStart, {&H11, &H22, &H33, &H44}), ":00000001FF"})
         Using form = OpenOnAdapter(serial, part, hv)
             form.FirmwareFolder.Text = IO.Path.GetFullPath("firm")
             form.FlashProgram.Text = "test.HEX"
@@ -80,14 +81,19 @@ Public Class Form1Tests
         Dim chip = IO.File.ReadAllBytes(serial & ".chip")
         ' Signature, then low, high, extended fuse and lock; flash from byte 7; EEPROM after 32 KB of flash.
         Assert.Equal(fuses, chip.Skip(3).Take(3).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal(flash, chip.Skip(7).Take(&H180).Select(Function(b) CInt(b)).ToArray())
-        Assert.Equal({&H11, &H22, &H33, &H44, 255}, chip.Skip(7 + 32768).Take(5).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal(flash, chip.Skip(7).Take(flash.Length).Select(Function(b) CInt(b)).ToArray())
+        Assert.Equal(Enumerable.Repeat(255, eepStart).Concat({&H11, &H22, &H33, &H44, 255}), chip.Skip(7 + 32768).Take(eepStart + 5).Select(Function(b) CInt(b)))
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub
 
     <Fact>
     Public Sub WritingFusesFlashAndEepromInLvModeLeavesThemOnTheChip()
         WritesFusesFlashAndEeprom("A1B2C3D4", "ATmega328P", False, {&HF7, &HDD, &HFD})
+    End Sub
+
+    <Fact>
+    Public Sub FilesThatStartAboveZeroOffAPageBoundaryAreWrittenAtTheirAddresses()
+        WritesFusesFlashAndEeprom("A1B2C3D4", "ATmega328P", False, {&HF7, &HDD, &HFD}, &H1C0, &H22)
     End Sub
 
     <Fact>
