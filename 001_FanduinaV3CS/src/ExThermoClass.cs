@@ -295,8 +295,8 @@ namespace FanduinaV3CS
                 {
                     e.ExThermoName.Add(mo["name"].ToString());
                     e.ExThermoValue.Add(0.0);
-                    str = mo["AdapterCompatibility"].ToString();
-                    mo["VideoProcessor"].ToString();
+                    str = Convert.ToString(mo["AdapterCompatibility"]);
+                    Convert.ToString(mo["VideoProcessor"]);
                     try
                     {
                         if (str.ToUpper().Trim() == "NVIDIA")

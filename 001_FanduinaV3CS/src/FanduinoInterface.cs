@@ -386,8 +386,9 @@ namespace FanduinaV3CS
                         vrtTestModeChanged = false;
                         vrtTestCount++;
                         // Each Test line counts up. A line naming the tested fan sets the duty and
-                        // resets the count. After more than vrtTestCountMax (5) lines without that
-                        // fan, test mode ends and TestOff is queued.
+                        // resets the count; with no fan under test (after TestOff or the timeout)
+                        // the line's fan becomes the tested one. After more than vrtTestCountMax (5)
+                        // lines without that fan, test mode ends and TestOff is queued.
                         if (vrtTestCount > vrtTestCountMax)
                         {
                             vrtTestModeON = false;
@@ -398,8 +399,9 @@ namespace FanduinaV3CS
                         else
                         {
                             // Lines naming any other fan only count towards the timeout.
-                            if (strData.Length > 2 && vrtTestModeFan == int.Parse(strData[1].Trim()))
+                            if (strData.Length > 2 && (vrtTestModeFan == 0 || vrtTestModeFan == int.Parse(strData[1].Trim())))
                             {
+                                vrtTestModeFan = int.Parse(strData[1].Trim());
                                 vrtTestModeDuty = int.Parse(strData[2].Trim());
                                 vrtTestCount = 0;
                             }
@@ -432,7 +434,7 @@ namespace FanduinaV3CS
                     // Test mode answers only on every 20th read. timerVRT polls every 10 ms, so
                     // one Fan line goes out roughly every 200 ms, and all other reads return
                     // empty.
-                    if (lineNum == 20)
+                    if (lineNum >= 20)
                     {
                         lineNum = 0;
                         VrtFanTachCalc();
@@ -1013,7 +1015,13 @@ namespace FanduinaV3CS
                 //***************************************
                 else if (portType == PORTTYPE_VRT)
                 {
-                    vrtPort.WriteString(this.serialSend);
+                    try
+                    {
+                        vrtPort.WriteString(this.serialSend);
+                    }
+                    catch
+                    {
+                    }
                 }
 
                 //送信データをリストボックスに表示
@@ -1159,7 +1167,7 @@ namespace FanduinaV3CS
                                     // overStep. Example: MaxPWM 4, MaxFan 6 gives overStep 2, so
                                     // fan index 4 reads field 4, the same field fan index 2 was
                                     // read from in the first loop.
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Tmin = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1173,7 +1181,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Tmax = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1187,7 +1195,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Tstop = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1204,7 +1212,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Dmin = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1218,7 +1226,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Dmax = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1232,7 +1240,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].Dman = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1249,7 +1257,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].FanThm = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -1266,7 +1274,7 @@ namespace FanduinaV3CS
                                 }
                                 if (overStep > 0)
                                 {
-                                    for (int i = intPWMTemp; i <= intFanTemp; i++)
+                                    for (int i = intPWMTemp; i < intFanTemp; i++)
                                     {
                                         this.FanParam[i].FanMan = Convert.ToInt32(strReceived[i + 2 - overStep]);
                                     }
@@ -2094,7 +2102,15 @@ namespace FanduinaV3CS
         {
             if (FanduinaSettings.FicProp[FicNum].LogEnable)
             {
-                if (!LogWrite())
+                bool logWritten = false;
+                try
+                {
+                    logWritten = LogWrite();
+                }
+                catch
+                {
+                }
+                if (!logWritten)
                 {
                     MessageBox.Show(
                         Resources.ErrLogWrite,
@@ -2145,9 +2161,10 @@ namespace FanduinaV3CS
                 // file is not created yet and a later tick tries again.
                 if (logHeader.Length > 0)
                 {
-                    StreamWriter sr = new StreamWriter(logFilePt, false, enc);
-                    sr.WriteLine(logHeader);
-                    sr.Close();
+                    using (StreamWriter sr = new StreamWriter(logFilePt, false, enc))
+                    {
+                        sr.WriteLine(logHeader);
+                    }
                 }
             }
 
@@ -2159,9 +2176,10 @@ namespace FanduinaV3CS
             if (logBody.Length > 0)
             {
                 //ファイルの書き足し
-                StreamWriter sw = new StreamWriter(logFilePt, true, enc);
-                sw.WriteLine(logBody);
-                sw.Close();
+                using (StreamWriter sw = new StreamWriter(logFilePt, true, enc))
+                {
+                    sw.WriteLine(logBody);
+                }
                 return true;
             }
             return false;

@@ -390,11 +390,12 @@ namespace FanduinaV3CS
             boxFanName.Text = boxFanName.Text.Trim();
 
             int i = boxFanName.TextLength;
-            // A length outside 1..6 only shows a message; the text stays and e.Cancel is not set,
-            // so focus can still leave the box.
+            // A length outside 1..6 shows a message and a longer name is cut to six characters;
+            // e.Cancel is not set, so focus can still leave the box.
             if ((i < 1) | (i > 6))
             {
                 MessageBox.Show(Properties.Resources.ErrFanName, Properties.Resources.ErrorMessage, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                if (i > 6) { boxFanName.Text = boxFanName.Text.Substring(0, 6); }
             }
         }
 
@@ -547,8 +548,8 @@ namespace FanduinaV3CS
         //テストモード終了
         private void barDman_MouseLeave(object sender, System.EventArgs e)
         {
-            // Test mode ends when the mouse leaves the slider, even if the slider still has focus;
-            // a later click on it starts test mode again.
+            // Test mode ends when the mouse leaves the slider, even if the slider keeps the focus,
+            // and when the focus leaves it; a later click on it starts test mode again.
             ExitTestMode();
         }
 
@@ -689,6 +690,7 @@ namespace FanduinaV3CS
             this.barDman.Enter += new System.EventHandler(this.barDman_Enter);
             this.barDman.MouseDown += new System.Windows.Forms.MouseEventHandler(this.barDman_MouseDown);
             this.barDman.MouseLeave += new System.EventHandler(this.barDman_MouseLeave);
+            this.barDman.Leave += new System.EventHandler(this.barDman_MouseLeave);
             // 
             // boxFanMan
             // 

@@ -560,19 +560,18 @@ namespace FanduinaV3CS
 
                         SolidBrush textColorBrush = new SolidBrush(Color.FromArgb(textColor));
                         Font f = new Font("MS UI Gothic", 80, FontStyle.Bold);
-                        Bitmap orgIcon = new Bitmap(LightIcon.ToBitmap());
+                        Bitmap orgIcon = LightIcon.ToBitmap();
                         Graphics drawMap = Graphics.FromImage(orgIcon);
                         drawMap.DrawString(shwTmp, f, textColorBrush, shiftX, 10);
-                        // GetHicon creates a native handle. It is destroyed below after NotifyIcon
-                        // has taken the icon.
+                        // GetHicon creates a native handle. NotifyIcon takes a copy that owns its
+                        // own handle, so this one is destroyed below.
                         Icon icn = Icon.FromHandle(orgIcon.GetHicon());
-                        notifyIconFanduina.Icon = icn;
+                        notifyIconFanduina.Icon = (Icon)icn.Clone();
                         notifyIconFanduina.Text = thmName;
                         orgIcon.Dispose();
                         f.Dispose();
                         drawMap.Dispose();
                         textColorBrush.Dispose();
-                        // The Icon object still in notifyIconFanduina.Icon wraps this handle.
                         DestroyIcon(icn.Handle);           //Iconを捨てる。
                     }
                     catch

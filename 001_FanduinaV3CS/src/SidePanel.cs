@@ -588,25 +588,24 @@ namespace FanduinaV3CS
 					// Snapping uses the bounds of the screen the panel is on. Within 10 pixels of
 					// an edge, the panel is pulled flush to it. Left and top take priority over
 					// right and bottom.
-					int MaxScreenHeight = System.Windows.Forms.Screen.GetBounds(this).Height;
-					int MaxScreenWidth = System.Windows.Forms.Screen.GetBounds(this).Width;
+					Rectangle screenBounds = System.Windows.Forms.Screen.GetBounds(this);
 
-					if (this.Left <= 10)
+					if (this.Left <= screenBounds.Left + 10)
 					{
-						this.Left = 0;
+						this.Left = screenBounds.Left;
 					}
-					else if (this.Right >= MaxScreenWidth - 10)
+					else if (this.Right >= screenBounds.Right - 10)
 					{
-						this.Left = MaxScreenWidth - this.Size.Width;
+						this.Left = screenBounds.Right - this.Size.Width;
 					}
 
-					if (this.Top <= 10)
+					if (this.Top <= screenBounds.Top + 10)
 					{
-						this.Top = 0;
+						this.Top = screenBounds.Top;
 					}
-					else if (this.Bottom >= MaxScreenHeight - 10)
+					else if (this.Bottom >= screenBounds.Bottom - 10)
 					{
-						this.Top = MaxScreenHeight - this.Size.Height;
+						this.Top = screenBounds.Bottom - this.Size.Height;
 					}
 				}
 

@@ -97,11 +97,12 @@ namespace FanduinaV3CS
                 foreach (FontFamily font in installed.Families)
                 {
                     //フォントスタイル(通常:Regular, 太字:Bold, 斜体:Italic,下線付き:Underline,中央線付き:Strikeout)が通常の場合リストに加える
-                    if (font.IsStyleAvailable(FontStyle.Regular))
+                    if (font.IsStyleAvailable(FontStyle.Regular) && !fontBox.Items.Contains(font.Name))
                     {
                         fontBox.Items.Add(font.Name);
                     }
                 }
+                installed.Dispose();
             }
         }
 
@@ -198,26 +199,34 @@ namespace FanduinaV3CS
         {
             // One dialog is shared by all four swatches, so it opens on the colour last picked for
             // any of them.
-            colorDialog1.ShowDialog();
-            fanTitleColor.BackColor = colorDialog1.Color;
+            if (colorDialog1.ShowDialog() == DialogResult.OK)
+            {
+                fanTitleColor.BackColor = colorDialog1.Color;
+            }
         }
 
         private void thmTitleColor_Click(object sender, EventArgs e)
         {
-            colorDialog1.ShowDialog();
-            thmTitleColor.BackColor = colorDialog1.Color;
+            if (colorDialog1.ShowDialog() == DialogResult.OK)
+            {
+                thmTitleColor.BackColor = colorDialog1.Color;
+            }
         }
 
         private void fanBackColor_Click(object sender, EventArgs e)
         {
-            colorDialog1.ShowDialog();
-            fanBackColor.BackColor = colorDialog1.Color;
+            if (colorDialog1.ShowDialog() == DialogResult.OK)
+            {
+                fanBackColor.BackColor = colorDialog1.Color;
+            }
         }
 
         private void thmBackColor_Click(object sender, EventArgs e)
         {
-            colorDialog1.ShowDialog();
-            thmBackColor.BackColor = colorDialog1.Color;
+            if (colorDialog1.ShowDialog() == DialogResult.OK)
+            {
+                thmBackColor.BackColor = colorDialog1.Color;
+            }
         }
     }
 }

@@ -296,7 +296,7 @@ namespace FanduinaV3CS
         {
             // The picked colour becomes both the text and the bar colour. It shows only while
             // FanColorCommon is false.
-            colorDialogFan.ShowDialog();
+            if (colorDialogFan.ShowDialog() != DialogResult.OK) return;
             FanTextColor = colorDialogFan.Color;
             FanBarColor = colorDialogFan.Color;
         }
@@ -523,8 +523,10 @@ namespace FanduinaV3CS
                 this.Size = new Size((int)(originalSize.Width * resizeRate), (int)(originalSize.Height * resizeRate));
                 fanDutyNum.Size = this.Size;
                 // The image is rebuilt to the new size on every refresh, so the drawing always
-                // matches the control size.
+                // matches the control size; the one it replaces is disposed.
+                Image oldImage = fanDutyNum.Image;
                 fanDutyNum.Image = new Bitmap(fanDutyNum.Size.Width, fanDutyNum.Size.Height);
+                if (oldImage != null) oldImage.Dispose();
                 Graphics gra = Graphics.FromImage(fanDutyNum.Image);
                 Rectangle defRec = new Rectangle(0, (int)(2.5 * resizeRate), (int)(originalSize.Width * resizeRate), (int)((originalSize.Height - 3.5) * resizeRate));
                 SolidBrush defBrush = new SolidBrush(Color.LightGray);
@@ -542,7 +544,9 @@ namespace FanduinaV3CS
                 dutBrush.Dispose();
                 defBrush.Dispose();
                 fanDutyNum.Text = FanDuty.ToString();
+                Font oldFont = fanDutyNum.Font;
                 fanDutyNum.Font = new Font(fontName, (float)(fontSize * resizeRate));
+                if (oldFont != Control.DefaultFont) oldFont.Dispose();
                 fanDutyNum.ForeColor = fanDutyNumColor;
             }
             catch

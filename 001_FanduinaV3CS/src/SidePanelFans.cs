@@ -211,14 +211,14 @@ namespace FanduinaV3CS
 
         private void titleColor_Click(object sender, EventArgs e)
         {
-            colorDialogFans.ShowDialog();
+            if (colorDialogFans.ShowDialog() != DialogResult.OK) return;
             // Saved before it is applied, so the chosen colour persists with the settings.
             FanduinaSettings.FansTitleColorInt = colorDialogFans.Color.ToArgb();
             FanColor = colorDialogFans.Color;
         }
         private void backColor_Click(object sender, EventArgs e)
         {
-            colorDialogFans.ShowDialog();
+            if (colorDialogFans.ShowDialog() != DialogResult.OK) return;
             FanduinaSettings.FansBackColorInt = colorDialogFans.Color.ToArgb();
             this.BackColor = colorDialogFans.Color;
         }

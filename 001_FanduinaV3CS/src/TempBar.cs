@@ -112,7 +112,9 @@ namespace FanduinaV3CS
                 this.Size = new Size((int)(originalSize.Width * resizeRate), (int)(originalSize.Height * resizeRate));
                 thmPict.Size = this.Size;
                 
+                Image oldImage = thmPict.Image;
                 thmPict.Image = new Bitmap(thmPict.Size.Width, thmPict.Size.Height);
+                if (oldImage != null) oldImage.Dispose();
 
                 //描画
                 Graphics g = Graphics.FromImage(thmPict.Image);

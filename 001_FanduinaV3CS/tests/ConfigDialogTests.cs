@@ -70,6 +70,14 @@ namespace FanduinaV3CS.Tests
                 Harness.Call(row, "ExitTestMode");
                 Harness.Poll(fic, 2);
                 Assert.False(fic.IsTestModeOn);
+
+                // Tabbing onto the slider and away again ends test mode too.
+                TrackBar slider = Harness.Field<TrackBar>(row, "barDman");
+                Harness.Call(slider, "OnEnter", EventArgs.Empty);
+                Harness.Call(slider, "OnLeave", EventArgs.Empty);
+                Harness.Poll(fic, 2);
+                Assert.False(row.IsTestModeOn);
+                Assert.False(fic.IsTestModeOn);
                 dialog.Close();
             }
         }
@@ -140,18 +148,21 @@ namespace FanduinaV3CS.Tests
                 Harness.Field<TextBox>(row, "boxTmin").Text = "abc";
                 Harness.Field<TextBox>(row, "boxDmax").Text = "150";
                 Harness.Field<TextBox>(row, "boxFanName").Text = " ";
+                TextBox name = Harness.Field<TextBox>(Rows<FicConfigDialogFanParam>(dialog, "fanParam")[1], "boxFanName");
+                name.Text = "CPUFAN12";
                 TextBox tmin = Harness.Field<TextBox>(row, "boxTmin"), dmax = Harness.Field<TextBox>(row, "boxDmax");
                 var messages = Harness.Messages(() =>
                 {
                     Harness.Call(dialog, "buttonApply_Click", null, EventArgs.Empty);
                     dialog.Close();
                 });
+                FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
                 Assert.Contains(Properties.Resources.ErrInputNumeric, messages);
                 Assert.Contains(Properties.Resources.ErrInputValue, messages);
                 Assert.Contains(Properties.Resources.ErrFanName, messages);
                 Assert.Equal("0", tmin.Text);
                 Assert.Equal("100", dmax.Text);
-                FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
+                Assert.Equal("CPUFAN", name.Text);
             }
         }
     }

@@ -47,6 +47,15 @@ namespace FanduinaV3CS.Tests
                 Harness.Poll(fic, 700);
                 Assert.Equal(80, fic.FanData[0].FanDuty);
                 Assert.Equal(70, FanduinaSettings.FicProp[0].VrtFancon.VrtTemperature[0]);
+
+                // A Test line after TestOff tests the fan it names; a line with a bad field is dropped.
+                foreach (string line in new[] { "TestOff", "Test,2,40", "SetPrm,Dmax,80,x" })
+                {
+                    Harness.Field<TextBox>(fic, "commandSend").Text = line;
+                    Harness.Call(fic, "buttonSend_Click", fic, EventArgs.Empty);
+                    Harness.Poll(fic, 25);
+                }
+                Assert.Equal(40, fic.FanData[1].FanDuty);
                 FanduinaSettings.FicProp[0].VrtFancon = new VrtFanconStruct();
             }
         }
@@ -92,6 +101,14 @@ namespace FanduinaV3CS.Tests
                 Harness.Call(MainForm.SidePanel, "timerSidePanel_Tick", null, EventArgs.Empty);
                 SidePanelFans fans = Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans");
                 Assert.Equal(fic.FanData[0].FanTach.ToString(), Harness.Field<Label>(fans.Fan[0], "dispFanTach").Text);
+
+                // Each redraw of a duty bar disposes the picture and font it replaces.
+                Label duty = Harness.Field<Label>(Harness.Field<FanDutyBar>(fans.Fan[0], "dispFanDuty"), "fanDutyNum");
+                System.Drawing.Image image = duty.Image;
+                System.Drawing.Font font = duty.Font;
+                Harness.Call(MainForm.SidePanel, "timerSidePanel_Tick", null, EventArgs.Empty);
+                Assert.Throws<ArgumentException>(() => image.Width);
+                Assert.Throws<ArgumentException>(() => font.GetHeight());
                 MainForm.SidePanel.Dispose();
             }
         }
@@ -112,6 +129,33 @@ namespace FanduinaV3CS.Tests
                 Assert.Equal(0.8, MainForm.SidePanel.Opacity, 2);
                 FanduinaSettings.FansFanCount = 4;
                 FanduinaSettings.SidePanelOpacity = 1;
+                MainForm.SidePanel.Dispose();
+            }
+        }
+
+        [Fact]
+        public void CancelledColourDialogsKeepTheColours()
+        {
+            Harness.SaveSettings();
+            using (MainForm main = new MainForm())
+            {
+                main.Show();
+                SidePanelFans fans = Harness.Field<SidePanelFans>(MainForm.SidePanel, "Fans");
+                MainForm.SidePanel.sidePanelConfig_Click(null, EventArgs.Empty);
+                SidePanelConfigDialog dialog = Harness.Field<SidePanelConfigDialog>(MainForm.SidePanel, "SpDialog");
+                Label swatch = Harness.Field<Label>(dialog, "fanTitleColor");
+                System.Drawing.Color swatchColor = swatch.BackColor, title = fans.FanColor, text = fans.Fan[0].FanTextColor;
+                var shown = Harness.Messages(() =>
+                {
+                    Harness.Call(dialog, "fanTitleColor_Click", null, EventArgs.Empty);
+                    Harness.Call(fans, "titleColor_Click", null, EventArgs.Empty);
+                    Harness.Call(fans.Fan[0], "colorMenu_Click", null, EventArgs.Empty);
+                });
+                Assert.Equal(3, shown.Count);
+                Assert.Equal(swatchColor, swatch.BackColor);
+                Assert.Equal(title, fans.FanColor);
+                Assert.Equal(text, fans.Fan[0].FanTextColor);
+                dialog.Close();
                 MainForm.SidePanel.Dispose();
             }
         }

@@ -109,7 +109,7 @@ namespace FanduinaSFTemp
 				// reads.
 				IntPtr iPmap = MapViewOfFile(iHandle, FILE_MAP_READ, 0, 0, Marshal.SizeOf(typeof(SpeedFanValues)));
 				if (iPmap == IntPtr.Zero) {
-					// This early return leaves iHandle open.
+					CloseHandle(iHandle);
 					return false;
 				}
 
