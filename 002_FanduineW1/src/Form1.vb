@@ -266,8 +266,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Choosing an adapter opens it, reads fuses and signature, and closes it again. Any exception
-    ''' is shown, not only AVR_RW_Exception.
+    ''' Choosing an adapter opens it, reads fuses and signature, and closes it again, also when a
+    ''' step fails. Any exception is shown, not only AVR_RW_Exception.
     ''' </summary>
     Private Sub FT232RL_Serial_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles FT232RL_Serial.SelectedIndexChanged
         Try
@@ -278,13 +278,14 @@ Public Class Form1
             AVR_Close()
             FT232R_Close()
         Catch ex As Exception
+            AVR_FT232R_CloseAfterError()
             MsgBox(ex.Message, MsgBoxStyle.Critical, "FanduineW1")
         End Try
     End Sub
 
     ''' <summary>
     ''' Asks for confirmation, then writes fuses, flash and EEPROM in that order. An
-    ''' AVR_RW_Exception stops the whole sequence at the failing step.
+    ''' AVR_RW_Exception stops the whole sequence at the failing step and closes the adapter.
     ''' </summary>
     Private Sub Firm_write_Click(sender As System.Object, e As System.EventArgs) Handles Firm_write.Click
 
@@ -318,6 +319,7 @@ Public Class Form1
             MsgBox(My.Resources.MsgwriteSuccess, MsgBoxStyle.OkOnly, "FanduineW1")
 
         Catch ex As AVR_RW_Exception
+            AVR_FT232R_CloseAfterError()
             MsgBox(ex.Message, MsgBoxStyle.Critical, "FanduineW1")
         End Try
 
@@ -678,14 +680,14 @@ Public Class Form1
         Next
 
         ' After the last page, only HV mode sends a no-operation command and waits for SDO before
-        ' reading back. A failure there returns without an exception, and the verify is skipped.
+        ' reading back. A failure there is a write error.
         If Mode_LVSP.Checked = True Then
             '動作が不安定になる
             '何も書かない
         Else
             AVR_LoadNoOperationCommand_HV(er)
             If er <> ERR_Valid Then
-                Return
+                Throw New AVR_RW_Exception(My.Resources.ErrWriteFlash)
             End If
         End If
 
@@ -844,6 +846,7 @@ Public Class Form1
         Dim RecLenL As Integer               'レコード長 10進数
         Dim RecordType As String             'レコードタイプ
         Dim BuffPos As Integer               '配列の位置
+        Dim reader As System.IO.StreamReader = Nothing
 
         Try
             'HEXファイルの読み込み
@@ -855,7 +858,7 @@ Public Class Form1
                 HEXFile = FirmwareFolder.Text & "\" & EEPROMData.Text
             End If
             '読みこみStreamを開く
-            Dim reader As New System.IO.StreamReader(HEXFile)
+            reader = New System.IO.StreamReader(HEXFile)
 
             AdrBgn = 0 'ファイル先頭アドレスを0とする
             AdrEnd = 0 'ファイル終端アドレスを0とする
@@ -931,6 +934,7 @@ Public Class Form1
             ' A bad hex digit, a missing file or a short line all land here as er = 1. Write_Flash
             ' and Write_EEP turn that into a read-file error.
             er = 1
+            If reader IsNot Nothing Then reader.Close()
         End Try
     End Sub
 
@@ -1077,6 +1081,21 @@ Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' After a failed step, leaves programming mode and closes the adapter as far as they still
+    ''' answer, so that the next try can open it again.
+    ''' </summary>
+    Private Sub AVR_FT232R_CloseAfterError()
+        Try
+            AVR_Close()
+        Catch
+        End Try
+        Try
+            FT232R_Close()
+        Catch
+        End Try
+    End Sub
+
 #End Region
 
 #Region "LVSPモード"
@@ -1216,8 +1235,8 @@ Public Class Form1
             Return
         End If
 
-        AVR_Ready = 0
-        Do While AVR_Ready <> 0
+        AVR_Ready = AVR_Is_Busy
+        Do While AVR_Ready = AVR_Is_Busy And er = ERR_Valid
             AVR_Busy_LV(AVR_Ready, er)
             System.Threading.Thread.Sleep(20)
         Loop
@@ -1228,8 +1247,8 @@ Public Class Form1
             Return
         End If
 
-        AVR_Ready = 0
-        Do While AVR_Ready <> 0
+        AVR_Ready = AVR_Is_Busy
+        Do While AVR_Ready = AVR_Is_Busy And er = ERR_Valid
             AVR_Busy_LV(AVR_Ready, er)
             System.Threading.Thread.Sleep(20)
         Loop
@@ -1664,10 +1683,10 @@ Public Class Form1
         System.Threading.Thread.Sleep(20)
         AVR_WR_LV(4, DataIn, DataOut, er)
 
-        ' Enabling counts as done only when the fourth returned byte equals DataIn(2) and the
+        ' Enabling counts as done only when the third returned byte echoes DataIn(1) (&H53) and the
         ' transfer itself succeeded. Otherwise every later LV call would run on a target that is
         ' not listening.
-        If DataOut(3) <> DataIn(2) Or er <> ERR_Valid Then
+        If DataOut(2) <> DataIn(1) Or er <> ERR_Valid Then
             er = 1
             Return
         End If

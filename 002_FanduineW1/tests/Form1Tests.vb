@@ -126,8 +126,8 @@ Public Class Form1Tests
             form.Show()
             Assert.Equal({Global.FanduineW1.My.Resources.ErrConnectFT232RL}, Answer.Messages(Sub() Click(form, "FT232RL_Serial_Clicked", form.FT232RL_Serial)))
 
-            IO.File.WriteAllLines("ftd2xx-devices.txt", {"A1B2C3D4 ATmega328P", "FT000003 none"})
-            form.FT232RL_Serial.Items.AddRange({"A1B2C3D4", "FT000003"})
+            IO.File.WriteAllLines("ftd2xx-devices.txt", {"FT000004 ATmega328P", "FT000003 none"})
+            form.FT232RL_Serial.Items.AddRange({"FT000004", "FT000003"})
             form.FT232RL_Serial.SelectedIndex = 0
             form.FirmwareFolder.Text = IO.Path.GetFullPath("bad")
             form.FlashProgram.Text = "bad.HEX"
@@ -140,6 +140,8 @@ Public Class Form1Tests
 
             Dim shown = Answer.Messages(Sub() form.FT232RL_Serial.SelectedIndex = 1)
             Assert.Equal({Global.FanduineW1.My.Resources.ErrPrepairAVR}, shown)
+            ' Each failure closed the adapter, so the next try opens it again.
+            Assert.Equal({Global.FanduineW1.My.Resources.MsgWriteOK, Global.FanduineW1.My.Resources.ErrPrepairAVR}, Answer.Messages(Sub() Click(form, "Firm_write_Click", form.Firm_write)))
         End Using
         IO.File.Delete("ftd2xx-devices.txt")
     End Sub

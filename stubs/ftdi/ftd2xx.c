@@ -3,7 +3,8 @@
  * Adapters: ftd2xx-devices.txt in the current folder, one a line: "<serial number> <part>", part
  * being ATmega88, ATmega88P, ATmega168, ATmega168P, ATmega328P or ATtiny85, or "none" for an
  * adapter with no chip that answers; with no adapter at all, listing
- * fails with FT_DEVICE_NOT_FOUND, as with no adapter plugged in. The chip's fuses, lock, flash and
+ * fails with FT_DEVICE_NOT_FOUND, as with no adapter plugged in; an adapter not closed yet
+ * refuses to open again. The chip's fuses, lock, flash and
  * EEPROM are kept in <serial number>.chip in the same folder, written as soon as a write to the
  * chip completes, so a later run reads them back.
  * Synchronous bit-bang: each written byte sets the output pins; the byte read back for it is the
@@ -16,6 +17,7 @@
 #define FT_OK 0
 #define FT_INVALID_HANDLE 1
 #define FT_DEVICE_NOT_FOUND 2
+#define FT_DEVICE_NOT_OPENED 3
 #define FT_LIST_NUMBER_ONLY 0x80000000u
 #define FT_LIST_BY_INDEX 0x40000000u
 
@@ -108,6 +110,8 @@ static void save_chip(void)
 static int open_serial(const char *serial)
 {
     char serials[8][16], parts[8][16], path[64];
+    if (is_open && strcmp(serial_open, serial) == 0)
+        return FT_DEVICE_NOT_OPENED; /* already open, as the driver refuses a second open */
     int count = read_devices(serials, parts, 8);
     for (int i = 0; i < count; i++) {
         if (strcmp(serials[i], serial) == 0) {
