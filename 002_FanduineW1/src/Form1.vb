@@ -1235,11 +1235,11 @@ Public Class Form1
             Return
         End If
 
-        AVR_Ready = AVR_Is_Busy
-        Do While AVR_Ready = AVR_Is_Busy And er = ERR_Valid
-            AVR_Busy_LV(AVR_Ready, er)
-            System.Threading.Thread.Sleep(20)
-        Loop
+        AVR_Busy_LV(AVR_Ready, er)
+        If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
+            er = 1
+            Return
+        End If
 
         DataIn_LFuse(3) = LFuseByte
         AVR_WR_LV(4, DataIn_LFuse, DataOut, er)
@@ -1247,11 +1247,11 @@ Public Class Form1
             Return
         End If
 
-        AVR_Ready = AVR_Is_Busy
-        Do While AVR_Ready = AVR_Is_Busy And er = ERR_Valid
-            AVR_Busy_LV(AVR_Ready, er)
-            System.Threading.Thread.Sleep(20)
-        Loop
+        AVR_Busy_LV(AVR_Ready, er)
+        If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
+            er = 1
+            Return
+        End If
 
         DataIn_EFuse(3) = EFuseByte
         AVR_WR_LV(4, DataIn_EFuse, DataOut, er)
