@@ -296,7 +296,6 @@ namespace FanduinaV3CS
                     e.ExThermoName.Add(mo["name"].ToString());
                     e.ExThermoValue.Add(0.0);
                     str = Convert.ToString(mo["AdapterCompatibility"]);
-                    Convert.ToString(mo["VideoProcessor"]);
                     try
                     {
                         if (str.ToUpper().Trim() == "NVIDIA")

@@ -68,13 +68,13 @@ namespace FanduinaV3CS
         //  変　数
         //===================================
         // ファン情報
-        public FanDataStruct[] FanData = new FanDataStruct[6];
-        public ThmDataStruct[] ThmData = new ThmDataStruct[6];
+        public FanDataStruct[] FanData = new FanDataStruct[FicFanMax];
+        public ThmDataStruct[] ThmData = new ThmDataStruct[FicThmMax];
         public ThpDataStruct[] ThpData = new ThpDataStruct[1];
-        public FanParamStruct[] FanParam = new FanParamStruct[6];
-        public ThmParamStruct[] ThmParam = new ThmParamStruct[6];
-        public ThmParamStruct[] ImpThmParam = new ThmParamStruct[4];
-        public ThmParamStruct[] ExpThmParam = new ThmParamStruct[2];
+        public FanParamStruct[] FanParam = new FanParamStruct[FicFanMax];
+        public ThmParamStruct[] ThmParam = new ThmParamStruct[FicThmMax];
+        public ThmParamStruct[] ImpThmParam = new ThmParamStruct[FicImpThmMax];
+        public ThmParamStruct[] ExpThmParam = new ThmParamStruct[FicExpThmMax];
 
         private const int FicFanMax = 6;            //1台当たりのファン最大数
         private const int FicThmMax = 6;            //1台当たりの温度センサー最大数

@@ -115,7 +115,7 @@ namespace FanduinaV3CS
             // 
             this.exitMenu.Name = "exitMenu";
             resources.ApplyResources(this.exitMenu, "exitMenu");
-            this.exitMenu.Click += new System.EventHandler(this.eixtFanduinaV3_Click);
+            this.exitMenu.Click += new System.EventHandler(this.exitFanduinaV3_Click);
             // 
             // buttonExit
             // 

@@ -301,7 +301,7 @@ namespace FanduinaV3CS
         }
 
         //タスクトレイ＞Exit!/ボタンクリック
-        private void eixtFanduinaV3_Click(object sender, EventArgs e)
+        private void exitFanduinaV3_Click(object sender, EventArgs e)
         {
             FanduinaV3Exit();
         }

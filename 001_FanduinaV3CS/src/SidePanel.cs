@@ -573,7 +573,7 @@ namespace FanduinaV3CS
 					this.Opacity = FanduinaSettings.SidePanelOpacity;
 
 					// ResizeRate と Location の記憶
-                    FanduinaSettings.SidePanelResizeRate = System.Convert.ToDouble(resizeRate);
+                    FanduinaSettings.SidePanelResizeRate = resizeRate;
 
 					FanduinaSettings.SidePanelLocation = Location;
 				}

@@ -534,7 +534,7 @@ namespace FanduinaV3CS
 
                 // Fill width is duty/100 x 50 x rate. At duty 50 and rate 2 that is 50 of the 100
                 // pixels.
-                Rectangle dutyRec = new Rectangle(0, (int)(2.5 * resizeRate), (int)((double)(fanDuty / 100.0 * originalSize.Width) * resizeRate), (int)((double)(( originalSize.Height - 3.5) * resizeRate)));
+                Rectangle dutyRec = new Rectangle(0, (int)(2.5 * resizeRate), (int)(fanDuty / 100.0 * originalSize.Width * resizeRate), (int)((originalSize.Height - 3.5) * resizeRate));
                 // A vertical gradient over the whole image, running from white at the top to the
                 // bar colour.
                 LinearGradientBrush dutBrush = new LinearGradientBrush(gra.VisibleClipBounds, Color.White, fanDutyBarColor, LinearGradientMode.Vertical);

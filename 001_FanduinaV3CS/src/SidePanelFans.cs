@@ -108,16 +108,16 @@ namespace FanduinaV3CS
         /// <summary>
         /// Title row size at scale 1. The fan rows stack below it.
         /// </summary>
-        private Size originalPanelSize = (Size)(new System.Drawing.Point(156, 16));
-        private Size labelFanSize = (Size)(new System.Drawing.Point(50, 16));
+        private Size originalPanelSize = new Size(156, 16);
+        private Size labelFanSize = new Size(50, 16);
         private Point labelFanLoc = new System.Drawing.Point(0, 0);
         private string labelFanFontName = "tahoma";
         private int labelFanFontSize = 9;//いじんない！
-        private Size labelRpmSize = (Size)(new System.Drawing.Point(29, 15));
+        private Size labelRpmSize = new Size(29, 15);
         private Point labelRpmLoc = new System.Drawing.Point(74, 1);
         private string labelRpmFontName = "tahoma";
         private int labelRpmFontSize = 8;
-        private Size labelDutySize = (Size)(new System.Drawing.Point(21, 15));
+        private Size labelDutySize = new Size(21, 15);
         private Point labelDutyLoc = new System.Drawing.Point(134, 1);
         private string labelDutyFontName = "tahoma";
         private int labelDutyFontSize = 8;
@@ -144,31 +144,31 @@ namespace FanduinaV3CS
                 this.Controls.Add(Fan[i]);
                 Fan[i].Location = new Point(0, this.Size.Height);
                 Fan[i].ResizeRate = 1;
-                this.Size = (Size)new Point(this.Size.Width, this.Size.Height + Fan[i].Size.Height);
+                this.Size = new Size(this.Size.Width, this.Size.Height + Fan[i].Size.Height);
             }
-            this.Size = (Size)new Point(this.Size.Width, this.Size.Height + bottomMargin);
+            this.Size = new Size(this.Size.Width, this.Size.Height + bottomMargin);
 
         }
         public void RefreshDisp()
         {
-            labelFan.Size = (Size)new Point ((int)(labelFanSize.Width*rate),(int)(labelFanSize.Height*rate));
+            labelFan.Size = new Size((int)(labelFanSize.Width*rate),(int)(labelFanSize.Height*rate));
             labelFan.Location = new Point((int)(labelFanLoc.X * rate), (int)(labelFanLoc.Y * rate));
             // Fonts scale by rate and by FontSize/9, so 9 is the reference size. At rate 1 and
             // FontSize 12, the 8 pt headings become about 10.7 pt.
             labelFan.Font = new System.Drawing.Font(labelFanFontName, (float)(labelFanFontSize * rate * fanFontSize / 9.0D), System.Drawing.FontStyle.Bold);
 
-            labelRpm.Size = (Size)new Point((int)(labelRpmSize.Width * rate), (int)(labelRpmSize.Height * rate));
+            labelRpm.Size = new Size((int)(labelRpmSize.Width * rate), (int)(labelRpmSize.Height * rate));
             labelRpm.Location = new Point((int)(labelRpmLoc.X *rate),(int)(labelRpmLoc.Y * rate));
             labelRpm.Font = new System.Drawing.Font(labelRpmFontName, (float)(labelRpmFontSize * rate * fanFontSize / 9.0D));
 
-            labelDuty.Size = (Size)new Point((int)(labelDutySize.Width * rate), (int)(labelDutySize.Height * rate));
+            labelDuty.Size = new Size((int)(labelDutySize.Width * rate), (int)(labelDutySize.Height * rate));
             labelDuty.Location = new Point((int)(labelDutyLoc.X * rate), (int)(labelDutyLoc.Y * rate));
             labelDuty.Font = new System.Drawing.Font(labelDutyFontName, (float)(labelDutyFontSize * rate * fanFontSize / 9.0D));
 
 
             // The height is reset to the title row, and then the rows are stacked again at the new
             // scale.
-            this.Size = (Size)new Point((int)(originalPanelSize.Width * rate), (int)(originalPanelSize.Height * rate));
+            this.Size = new Size((int)(originalPanelSize.Width * rate), (int)(originalPanelSize.Height * rate));
             for (int i = 0; i < FanMax; i++)
             {
                 Fan[i].FontName = fanFontName;
@@ -194,11 +194,11 @@ namespace FanduinaV3CS
                 // Font and rate must be set before this call, because the row's RefreshDisp reads
                 // them.
                 Fan[i].RefreshDisp();
-                this.Size = (Size)new Point(this.Size.Width, this.Size.Height + Fan[i].Size.Height);
+                this.Size = new Size(this.Size.Width, this.Size.Height + Fan[i].Size.Height);
             }
 
             // The bottom margin scales too, so at rate 2 it is 16.
-            this.Size = (Size)new Point(this.Size.Width, this.Size.Height + (int)(bottomMargin * rate));
+            this.Size = new Size(this.Size.Width, this.Size.Height + (int)(bottomMargin * rate));
         }
 
         private void Fans_Load(object sender, EventArgs e)

@@ -28,7 +28,7 @@ namespace FanduinaV3CS.Tests
             FanduinaSettings.SidePanelOpacity = 0.7;
             FanduinaSettings.FicProp[1].PortName = "VRT1";
             FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 44;
-            Harness.Call(main, "eixtFanduinaV3_Click", null, EventArgs.Empty);
+            Harness.Call(main, "exitFanduinaV3_Click", null, EventArgs.Empty);
             FanduinaSettings.SidePanelOpacity = 1;
             FanduinaSettings.FicProp[1].PortName = "off";
             FanduinaSettings.FicProp[0].VrtFancon.VrtFanParam[2].Tmax = 50;
