@@ -255,7 +255,7 @@ Public Class Form1
                 ' Eight characters are reserved as the buffer the DLL writes the serial number
                 ' into.
                 FT232Serial = Space(8)
-                FT_Status = FT_GetDeviceString(CInt(i), FT232Serial, FT_LIST_BY_INDEX Or FT_OPEN_BY_SERIAL_NUMBER)
+                FT_Status = FT_GetDeviceString(i, FT232Serial, FT_LIST_BY_INDEX Or FT_OPEN_BY_SERIAL_NUMBER)
                 'シリアル番号の読みとりが成功した場合
                 If FT_Status = FT_OK Then
                     Me.FT232RL_Serial.Items.Add(FT232Serial)
@@ -386,7 +386,7 @@ Public Class Form1
         ' A cancelled dialog keeps the old folder, but the file names are still refreshed from it.
         ' Dir returns only the first match, or an empty string when none exists.
         If Firmfolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            FirmwareFolder.Text = Firmfolder.SelectedPath.ToString
+            FirmwareFolder.Text = Firmfolder.SelectedPath
         End If
 
         'フォルダー内のファイル名の取得 プログラムメモリ
@@ -922,7 +922,7 @@ Public Class Form1
             ' becomes 1.
             AdrEnd = AdrEnd - 1
             If AdrEnd < 0 Then
-                er = 1
+                er = ERR_Invalid
             Else
                 er = ERR_Valid
             End If
@@ -933,7 +933,7 @@ Public Class Form1
         Catch ex As Exception
             ' A bad hex digit, a missing file or a short line all land here as er = 1. Write_Flash
             ' and Write_EEP turn that into a read-file error.
-            er = 1
+            er = ERR_Invalid
             If reader IsNot Nothing Then reader.Close()
         End Try
     End Sub
@@ -989,7 +989,7 @@ Public Class Form1
         End If
 
         For i = 0 To (NumDevs - 1)
-            FT_Status = FT_OpenByIndex(CInt(i), FT_Handle)
+            FT_Status = FT_OpenByIndex(i, FT_Handle)
             If FT_Status = FT_OK Then
                 FT_Status = FT_ResetDevice(FT_Handle)
                 If FT_Status = FT_OK Then
@@ -1016,7 +1016,7 @@ Public Class Form1
         Dim ByteStatus As Byte
 
         'FT232R_Serial.Text　で　指定されたシリアル番号読みとる
-        FT_Status = FT_OpenBySerialNumber(FT232RL_Serial.Text.ToString, FT_OPEN_BY_SERIAL_NUMBER, FT_Handle)
+        FT_Status = FT_OpenBySerialNumber(FT232RL_Serial.Text, FT_OPEN_BY_SERIAL_NUMBER, FT_Handle)
 
         If FT_Status <> FT_OK Then
             Throw New AVR_RW_Exception(My.Resources.ErrOpenFT232RL)
@@ -1116,7 +1116,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1162,7 +1162,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1225,7 +1225,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1237,7 +1237,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1249,7 +1249,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1279,7 +1279,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1347,7 +1347,7 @@ Public Class Form1
         '上記の24bitコマンドデータを読込むコマンドの送信
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1439,7 +1439,7 @@ Public Class Form1
         '上記の24bitコマンドデータを書込むコマンドの送信
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1467,7 +1467,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1517,7 +1517,7 @@ Public Class Form1
         '上記の24bitコマンドデータを読込むコマンドの送信
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1599,7 +1599,7 @@ Public Class Form1
         '上記の24bitコマンドデータを書込むコマンドの送信
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1623,7 +1623,7 @@ Public Class Form1
 
         AVR_Busy_LV(AVR_Ready, er)
         If er = ERR_Invalid Or AVR_Ready = AVR_Is_Busy Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1654,7 +1654,7 @@ Public Class Form1
         WriteData(0) = &H5F
         FT_Status = FT_Write(FT_Handle, WriteData, DataLen, AVR_Ready)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1662,21 +1662,21 @@ Public Class Form1
         WriteData(0) = &H5E
         FT_Status = FT_Write(FT_Handle, WriteData, DataLen, AVR_Ready)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
         System.Threading.Thread.Sleep(20)
         WriteData(0) = &HDE
         FT_Status = FT_Write(FT_Handle, WriteData, DataLen, AVR_Ready)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
         System.Threading.Thread.Sleep(20)
         WriteData(0) = &H5E
         FT_Status = FT_Write(FT_Handle, WriteData, DataLen, AVR_Ready)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
         'データが意図通りに書き込めたかを確認
@@ -1687,7 +1687,7 @@ Public Class Form1
         ' transfer itself succeeded. Otherwise every later LV call would run on a target that is
         ' not listening.
         If DataOut(2) <> DataIn(1) Or er <> ERR_Valid Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1707,7 +1707,7 @@ Public Class Form1
         WriteData(0) = &HFF
         FT_Status = FT_Write(FT_Handle, WriteData, DataLen, AVR_Ready)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1737,7 +1737,7 @@ Public Class Form1
             AVR_WR_LV(4, DataIn, DataOut, er)
             If er <> ERR_Valid Then
                 AVR_Ready = AVR_Is_Busy
-                er = 1
+                er = ERR_Invalid
                 Return
             End If
             Ready = DataOut(3) And &H1
@@ -1868,21 +1868,21 @@ Public Class Form1
         ' leftovers from an earlier call.
         FT_Status = FT_Purge(FT_Handle, FT_PURGE_RX + FT_PURGE_TX)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         FT_Status = FT_Write(FT_Handle, WB, NB, Wvalue)
         'AVR_WRにアウトプットポートデータ　信号を書き込む
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         FT_Status = FT_Read(FT_Handle, RB, NB, Rvalue)
         'AVR_WRにMISOのインプットポートデータ　信号を読み込む
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -1913,7 +1913,7 @@ Public Class Form1
 
             AVR_WR_HV(4, LI, Iin, Dout, er)
             If er <> ERR_Valid Then
-                er = 1
+                er = ERR_Invalid
                 Return
             End If
 
@@ -2584,7 +2584,7 @@ Public Class Form1
         Pd = &H4
         FT_Status = FT_SetBitMode(FT_Handle, MD, Pd)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
@@ -2625,7 +2625,7 @@ Public Class Form1
         pd = &H4
         FT_Status = FT_SetBitMode(FT_Handle, MD, pd)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
         System.Threading.Thread.Sleep(10)
@@ -2664,7 +2664,7 @@ Public Class Form1
         'WriteByte信号にポートデータが返ってきているので、
         'ポート信号に戻してやる
         Counter = 0
-        For i = 0 To CInt(num - 1)
+        For i = 0 To num - 1
             Dout(i) = 0
             For bitnum = 7 To 0 Step -1
                 Counter = Counter + 2
@@ -2778,7 +2778,7 @@ Public Class Form1
             End If
         Next
 
-        er = 1
+        er = ERR_Invalid
     End Sub
 
     ''' <summary>
@@ -2792,31 +2792,31 @@ Public Class Form1
 
         FT_Status = FT_Purge(FT_Handle, FT_PURGE_RX + FT_PURGE_TX)
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         FT_Status = FT_Write(FT_Handle, WB, NB, Wvalue)
         'AVR_WRにアウトプットポートデータ　信号を書き込む
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         If Wvalue = 0 Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         FT_Status = FT_Read(FT_Handle, RB, NB, Rvalue)
         'AVR_WRにMISOのインプットポートデータ　信号を読み込む
         If FT_Status <> FT_OK Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
         If Rvalue = 0 Then
-            er = 1
+            er = ERR_Invalid
             Return
         End If
 
