@@ -80,16 +80,25 @@ static void chip_path(char *path)
     snprintf(path, 64, "%s.chip", serial_open);
 }
 
-static void new_chip(const char *part)
+/* The parts a chip can be, with their signature and flash page size in words. */
+static const struct part { const char *name; unsigned char sig[3]; int page_words; } known_parts[] = {
+    {"ATmega88", {0x1E, 0x93, 0x0A}, 32}, {"ATmega88P", {0x1E, 0x93, 0x0F}, 32},
+    {"ATmega168", {0x1E, 0x94, 0x06}, 64}, {"ATmega168P", {0x1E, 0x94, 0x0B}, 64},
+    {"ATmega328P", {0x1E, 0x95, 0x0F}, 64}, {"ATtiny85", {0x1E, 0x93, 0x0B}, 32}};
+
+static const struct part *find_part(const char *name)
 {
-    static const struct { const char *name; unsigned char sig[3]; } parts[] = {
-        {"ATmega88", {0x1E, 0x93, 0x0A}}, {"ATmega88P", {0x1E, 0x93, 0x0F}},
-        {"ATmega168", {0x1E, 0x94, 0x06}}, {"ATmega168P", {0x1E, 0x94, 0x0B}},
-        {"ATmega328P", {0x1E, 0x95, 0x0F}}, {"ATtiny85", {0x1E, 0x93, 0x0B}}};
+    for (unsigned i = 0; i < sizeof known_parts / sizeof known_parts[0]; i++)
+        if (strcmp(known_parts[i].name, name) == 0)
+            return &known_parts[i];
+    return NULL;
+}
+
+static void new_chip(const struct part *part)
+{
     memset(&chip, 0xFF, sizeof chip);
-    for (unsigned i = 0; i < sizeof parts / sizeof parts[0]; i++)
-        if (strcmp(parts[i].name, part) == 0)
-            memcpy(chip.sig, parts[i].sig, 3);
+    if (part)
+        memcpy(chip.sig, part->sig, 3);
     /* factory fuses */
     chip.lfuse = 0x62;
     chip.hfuse = 0xD9;
@@ -117,13 +126,12 @@ static int open_serial(const char *serial)
         if (strcmp(serials[i], serial) == 0) {
             strcpy(serial_open, serial);
             strcpy(device_part, parts[i]);
-            /* flash page size in words */
-            page_words = strcmp(parts[i], "ATmega168") == 0 || strcmp(parts[i], "ATmega168P") == 0
-                      || strcmp(parts[i], "ATmega328P") == 0 ? 64 : 32;
+            const struct part *part = find_part(parts[i]);
+            page_words = part ? part->page_words : 32;
             chip_path(path);
             FILE *f = fopen(path, "rb");
             if (!f || fread(&chip, sizeof chip, 1, f) != 1)
-                new_chip(parts[i]);
+                new_chip(part);
             if (f)
                 fclose(f);
             is_open = 1;
